@@ -63,4 +63,25 @@ errhandling:
 errhandling:
     End Sub
 
+    ''' <summary>
+    ''' Writes data(0..anz_zeilen, 0..anz_spalten) into a new sheet named Titel of a new workbook in
+    ''' a visible Excel instance, row 0 into sheet row 1.
+    ''' </summary>
+    Private Sub ObjectArrayToExcel(ByVal data(,) As Object, ByVal anz_zeilen As Integer, ByVal anz_spalten As Integer, ByVal Titel As String)
+        Dim lp1, lp2 As Integer
+        Dim oWB As Object = CreateObject("excel.sheet")
+        oWB.application.Visible = True
+        oWB.application.Workbooks.Add()
+        oWB.application.Sheets.Add()
+        With oWB.application.activesheet
+            .name = Titel
+            For lp1 = 0 To anz_zeilen
+                For lp2 = 0 To anz_spalten
+                    .cells(lp1 + 1, lp2 + 1).value = data(lp1, lp2)
+                Next
+            Next
+            .cells(1, 1).select()
+        End With
+    End Sub
+
 End Module

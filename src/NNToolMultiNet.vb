@@ -725,7 +725,7 @@ inputoutofindex:
     End Sub
 
     ''' <summary>
-    ''' Returns the text before the last backslash. Example: "C:\a\net.dsc" gives "C:\a".
+    ''' Returns the text before the last backslash or slash. Example: "C:\a\net.dsc" gives "C:\a".
     ''' </summary>
     Private Function pathfile(ByRef filen As String) As String
         Dim anzahl As Integer, pos As Integer, lastpos As Integer
@@ -733,13 +733,13 @@ inputoutofindex:
         anzahl = 0
         Do While pos > 0
             lastpos = pos
-            pos = InStr(pos + 1, filen, "\")
+            pos = InStr(pos + 1, Replace(filen, "/", "\"), "\")
         Loop
         pathfile = Left(filen, lastpos - 1)
     End Function
 
     ''' <summary>
-    ''' Returns the name between the last backslash and the next dot. Example: "C:\a\net.dsc" gives
+    ''' Returns the name between the last backslash or slash and the next dot. Example: "C:\a\net.dsc" gives
     ''' "net". With no dot after the name the result is "".
     ''' </summary>
     Private Function appfile(ByRef filen As String) As String
@@ -748,7 +748,7 @@ inputoutofindex:
         anzahl = 0
         Do While pos > 0
             lastpos = pos
-            pos = InStr(pos + 1, filen, "\")
+            pos = InStr(pos + 1, Replace(filen, "/", "\"), "\")
         Loop
         laenge = InStr(lastpos + 1, filen, ".") - lastpos - 1
         appfile = ""
@@ -776,9 +776,9 @@ inputoutofindex:
         End If
     End Function
 
-    Default Public ReadOnly Property NetPath(ByVal i As Integer) As String
+    Default Public ReadOnly Property NetName(ByVal i As Integer) As String
         Get
-            NetPath = alle_netze(i).path
+            NetName = alle_netze(i).path
         End Get
 
     End Property

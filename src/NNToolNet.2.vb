@@ -348,6 +348,9 @@ Partial Public Class NNToolNet
     End Get
     Set(ByVal Value As Integer)
       schrittzus = Value
+      ' Mode 2 takes the learn/test split from LernTestEinteilung, which needs the matrix: all
+      ' usable records start as learn records.
+      If Value = 2 Then set_lt_matrix()
     End Set
   End Property
 
@@ -829,7 +832,7 @@ Partial Public Class NNToolNet
     ' Changes the process working directory to the install folder and does not restore it.
     ChDir(installverz)
     x = "nnrun.exe"
-    x = installverz & "\" & x
+    x = Replace(installverz & "\" & x, "\", IO.Path.DirectorySeparatorChar)
     ' Both paths are quoted so that folders with spaces survive the command line.
     Dim cmdline As String = """" & x & """ " & """" & TaskFileName & """"
     If LernenUnVisible Then

@@ -307,6 +307,7 @@ Partial Public Class NNToolNet
                 End If
             End If
         Next outnr
+        CorrectExe = True
         Return CorrectExe
     End Function
     

@@ -58,7 +58,7 @@ Partial Public Class NNToolNet
         PrintLine(10, shift)
         FileClose(10)
         ChDir(installverz)
-        cmd2 = installverz & "\influ.exe"
+        cmd2 = Replace(installverz & "\influ.exe", "\", IO.Path.DirectorySeparatorChar)
         ' The paths are quoted so that spaces in them survive the command line.
         cmd = Chr(34) & cmd2 & Chr(34) & " " & Chr(34) & cmd & Chr(34)
         ' Wait is True, so this blocks until influ.exe ends.

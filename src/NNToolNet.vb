@@ -277,7 +277,7 @@ Partial Public Class NNToolNet
     End Property
 
     ''' <summary>
-    ''' Returns the text before the last backslash. Example: "C:\data\x.pat" gives "C:\data". With
+    ''' Returns the text before the last backslash or slash. Example: "C:\data\x.pat" gives "C:\data". With
     ''' no backslash, ppos stays 1 and the result is "".
     ''' </summary>
     Friend Shared Function pathfile(ByVal filen As String) As String
@@ -287,7 +287,7 @@ Partial Public Class NNToolNet
         ppos = 0
         While npos > 0
             ppos = npos
-            npos = InStr(npos + 1, filen, "\")
+            npos = InStr(npos + 1, filen.Replace("/", "\"), "\")
         End While
         pf = Left(filen, ppos - 1)
         Return pf
@@ -319,7 +319,7 @@ Partial Public Class NNToolNet
             ppos = 0
             While npos > 0
                 ppos = npos
-                npos = InStr(npos + 1, filen, "\")
+                npos = InStr(npos + 1, filen.Replace("/", "\"), "\")
             End While
             ' LastIndexOf is 0-based while ppos is the 1-based position of the last backslash, so
             ' their difference is exactly the name length. Example: for "C:\data\x.pat", ppos = 8
@@ -386,6 +386,7 @@ Partial Public Class NNToolNet
         path = pathfile(PatFile)
         namenzeile = 1
         OpenPatFile()
+        If PatFileOpen Then Analyse()
         NNOpenPatfileF = PatFileOpen
 
     End Function

@@ -482,8 +482,8 @@ Friend Class NNUserModule
 
         On Error GoTo ErrorHandler
         UserModuleGeladen = False
-        applicationname = appfile(filename)
-        path = pathfile(filename)
+        applicationname = NNToolNet.appfile(filename)
+        path = NNToolNet.pathfile(filename)
         FileOpen(1, filename, OpenMode.Input)
 
 
