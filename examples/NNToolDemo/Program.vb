@@ -7,11 +7,20 @@ Module Program
     Function Main(ByVal args() As String) As Integer
         If args.Length < 2 Then
             Console.WriteLine("usage: NNToolDemo open <file.pat> [output column ...]")
+            Console.WriteLine("       NNToolDemo train <file.pat> <test set mode 0-3> [output column ...]")
+            Console.WriteLine("       NNToolDemo eval <file.dsc> <v1;v2;...>")
             Return 2
         End If
         Select Case args(0)
             Case "open"
                 Return Oeffnen(args)
+            Case "train"
+                Dim net As NNToolNet = Lernen(args)
+                If net Is Nothing Then Return 1
+                Statistik(net)
+                Return 0
+            Case "eval"
+                Return Auswerten(args)
         End Select
         Console.WriteLine("unknown verb: " & args(0))
         Return 2
@@ -37,6 +46,64 @@ Module Program
         Ausgaenge(net, args, 2)
         For i = 1 To net.NNParamsges
             Console.WriteLine(String.Format("  {0}: {1}  {2}  {3}", i, net.ParameterNames(i), net.NNIO(i), net.TrafoType(i)))
+        Next
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Opens a data file, sets the outputs and the test set mode and trains; Nothing when it fails.
+    ''' </summary>
+    Function Lernen(ByVal args() As String) As NNToolNet
+        Dim net As New NNToolNet
+        If Not net.NNOpenPatfileF(IO.Path.GetFullPath(args(1))) Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return Nothing
+        End If
+        Ausgaenge(net, args, 3)
+        net.TestSetMode = CInt(args(2))
+        Dim ok As Boolean = net.LernenF()
+        Console.WriteLine("LernenF: " & ok)
+        If Not ok Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return Nothing
+        End If
+        Console.WriteLine("net: " & IO.Path.Combine(net.path, net.applicationname & ".dsc") & ", hidden nodes " & net.HiddenNodesCount)
+        Return net
+    End Function
+
+    ''' <summary>
+    ''' Prints training results and learn/test statistics of each output.
+    ''' </summary>
+    Sub Statistik(ByVal net As NNToolNet)
+        Dim i As Integer
+        Dim ok As Boolean = net.CalcLernTestSetF()
+        Console.WriteLine("CalcLernTestSetF: " & ok)
+        For i = 1 To net.OutputCount
+            Console.WriteLine(String.Format("  {0}: hidden {1}, iterations {2}, correlation {3}, rel. error {4}", net.OutputNames(i),
+                net.OutputNodeInnerNodes(i), net.OutputNodeIterations(i), net.OutputNodeCorrelation(i), net.OutputNodeRelError(i)))
+            Console.WriteLine(String.Format("     learn set: {0} records, R {1:0.0000}, rel. error {2:0.00} %, abs. error {3:0.0000}, A {4:0.0000}, B {5:0.0000}",
+                net.LernSetCounts(i), net.LernSetCorrelation(i), net.LernSetRelativeError(i), net.LernSetAbsoluteError(i), net.LernSetACoefficient(i), net.LernSetBCoefficient(i)))
+            Console.WriteLine(String.Format("     test set:  {0} records, R {1:0.0000}, rel. error {2:0.00} %, abs. error {3:0.0000}, A {4:0.0000}, B {5:0.0000}",
+                net.TestSetCounts(i), net.TestSetCorrelation(i), net.TestSetRelativeError(i), net.TestSetAbsoluteError(i), net.TestSetACoefficient(i), net.TestSetBCoefficient(i)))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads a saved net and evaluates one record of input values.
+    ''' </summary>
+    Function Auswerten(ByVal args() As String) As Integer
+        Dim net As New NNToolNet
+        Dim ok As Boolean = net.NNLoadF(IO.Path.GetFullPath(args(1)))
+        Console.WriteLine("NNLoadF: " & ok)
+        If Not ok Then Return 1
+        Dim werte() As String = args(2).Split(";"c)
+        Dim i As Integer
+        For i = 1 To net.InputCount
+            net.NetInput(i) = werte(i - 1)
+        Next
+        Console.WriteLine("NetEvalF: " & net.NetEvalF())
+        For i = 1 To net.OutputCount
+            Console.WriteLine("  " & net.OutputNames(i) & " = " & net.NetOutput(i))
         Next
         Return 0
     End Function

@@ -21,4 +21,25 @@ Friend Module TestData
         Return net
     End Function
 
+    ''' <summary>
+    ''' A net trained on a copy of the data file, with the given columns as outputs, 2 to 4 hidden
+    ''' nodes and 50 to 200 epochs.
+    ''' </summary>
+    Friend Function Trainiert(ByVal name As String, ByVal modus As Integer, ParamArray ausgaenge() As Integer) As NNToolNet
+        Dim net As New NNToolNet
+        Assert.True(net.NNOpenPatfileF(Kopie(name)))
+        For Each i As Integer In ausgaenge
+            net.Ausgang(i)
+        Next
+        net.MinInnerNodes = 2 : net.MaxInnerNodes = 4
+        net.MinLernSteps = 50 : net.MaxLernSteps = 200 : net.LernStepSize = 50
+        net.TestSetMode = modus
+        Assert.True(net.LernenF(), net.NNErrorMessage)
+        Return net
+    End Function
+
+    Friend Function DscDatei(ByVal net As NNToolNet) As String
+        Return Path.Combine(net.path, net.applicationname & ".dsc")
+    End Function
+
 End Module
