@@ -9,6 +9,7 @@ Module Program
             Console.WriteLine("usage: NNToolDemo open <file.pat> [output column ...]")
             Console.WriteLine("       NNToolDemo train <file.pat> <test set mode 0-3> [output column ...]")
             Console.WriteLine("       NNToolDemo eval <file.dsc> <v1;v2;...>")
+            Console.WriteLine("       NNToolDemo docu <file.pat> [output column ...]")
             Return 2
         End If
         Select Case args(0)
@@ -21,6 +22,13 @@ Module Program
                 Return 0
             Case "eval"
                 Return Auswerten(args)
+            Case "docu"
+                Dim net As NNToolNet = Lernen({args(0), args(1), "0"}.Concat(args.Skip(2)).ToArray())
+                If net Is Nothing Then Return 1
+                Dim ok As Boolean = net.Autodocu()
+                Console.WriteLine("Autodocu: " & ok & " " & net.NNErrorMessage)
+                Console.WriteLine("documentation: " & IO.Path.Combine(net.path, net.applicationname & "_protokoll.xls"))
+                Return If(ok, 0, 1)
         End Select
         Console.WriteLine("unknown verb: " & args(0))
         Return 2

@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft Excel's automation objects used by NNToolNetLib: a workbook and its
-' sheets. CreateObject("excel.sheet") creates a Workbook in a new Application, as Excel does.
+' sheets. CreateObject("excel.sheet") creates a Workbook in the running Application.
 ' SaveAs writes every sheet's cells as plain text, so a run can be read back.
 
 ''' <summary>A workbook (ProgId "excel.sheet"). It starts with one sheet, "Sheet1".</summary>
@@ -10,10 +10,20 @@ Public Class Workbook
     Friend SheetCounter As Integer
     Friend ActiveSheetRef As Worksheet
 
-    ''' <summary>Used by CreateObject("excel.sheet"): a workbook in an application of its own.</summary>
+    ''' <summary>
+    ''' Used by CreateObject("excel.sheet"): a workbook in the running Excel of this process,
+    ''' started by the first call, so that all such workbooks stay reachable through it.
+    ''' </summary>
     Public Sub New()
-        Me.New(New Application())
+        Me.New(Laufend())
     End Sub
+
+    Private Shared _laufend As Application
+
+    Private Shared Function Laufend() As Application
+        If _laufend Is Nothing Then _laufend = New Application()
+        Return _laufend
+    End Function
 
     Friend Sub New(app As Application)
         _app = app

@@ -1,0 +1,31 @@
+''' <summary>
+''' J11 and the Excel export: the documentation workbook that Autodocu saves through the Excel
+''' stand-in.
+''' </summary>
+Public Class DocuTests
+
+    <Fact>
+    Public Sub Autodocu_SavesTheNetsOwnFigures()
+        Dim net As NNToolNet = Trainiert("demo.pat", 0, 4, 3)
+        Assert.True(net.Autodocu(), net.NNErrorMessage)
+        Dim zeilen() As String = File.ReadAllLines(Path.Combine(net.path, net.applicationname & "_protokoll.xls"))
+        Assert.Contains("Application" & vbTab & "demo", zeilen)
+        Assert.Contains(zeilen, Function(z) z.StartsWith(" 1" & vbTab & "x1" & vbTab & net.NNMin(1).ToString("F4") & vbTab & net.NNMax(1).ToString("F4")))
+        Assert.Contains("Max. hidden nodes" & vbTab & "4", zeilen)
+        ' Output 2 is y: its learn-set row follows the learn-set heading, its test-set row the
+        ' test-set heading.
+        Dim lern As Integer = Array.IndexOf(zeilen, "Learn set statistics", Array.IndexOf(zeilen, "[Sheet]" & vbTab & "Learn set statistics"))
+        Dim test As Integer = Array.IndexOf(zeilen, "Test set statistics", Array.IndexOf(zeilen, "[Sheet]" & vbTab & "Test set statistics"))
+        Assert.StartsWith(String.Join(vbTab, " 2", "y", net.LernSetCorrelation(2).ToString("F4"), net.LernSetRelativeError(2).ToString("F4"),
+                                      net.LernSetAbsoluteError(2).ToString("F4")), zeilen(lern + 3))
+        Assert.StartsWith(" 2" & vbTab & "y" & vbTab & net.TestSetCorrelation(2).ToString("F4"), zeilen(test + 3))
+        ' One scatter plot per output on each plot sheet.
+        Assert.Contains("[Picture]" & vbTab & "31" & vbTab & "1", zeilen)
+    End Sub
+
+    <Fact>
+    Public Sub Autodocu_WithoutNet_ReturnsFalse()
+        Assert.False(New NNToolNet().Autodocu())
+    End Sub
+
+End Class
