@@ -9,6 +9,7 @@ Module Program
             Console.WriteLine("usage: NNToolDemo open <file.pat> [output column ...]")
             Console.WriteLine("       NNToolDemo train <file.pat> <test set mode 0-3> [output column ...]")
             Console.WriteLine("       NNToolDemo eval <file.dsc> <v1;v2;...>")
+            Console.WriteLine("       NNToolDemo influence <file.pat> [output column ...]")
             Return 2
         End If
         Select Case args(0)
@@ -21,6 +22,8 @@ Module Program
                 Return 0
             Case "eval"
                 Return Auswerten(args)
+            Case "influence"
+                Return Einfluesse(args)
         End Select
         Console.WriteLine("unknown verb: " & args(0))
         Return 2
@@ -105,6 +108,45 @@ Module Program
         For i = 1 To net.OutputCount
             Console.WriteLine("  " & net.OutputNames(i) & " = " & net.NetOutput(i))
         Next
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Trains a net on a data file (test set mode 0), opens the influence window, prints the
+    ''' influences of every input node on every output node and waits until the window is closed.
+    ''' </summary>
+    Function Einfluesse(ByVal args() As String) As Integer
+        Dim net As New NNToolNet
+        If Not net.NNOpenPatfileF(IO.Path.GetFullPath(args(1))) Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        Ausgaenge(net, args, 2)
+        Dim ok As Boolean = net.LernenF()
+        Console.WriteLine("LernenF: " & ok)
+        If Not ok Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        ' EinflussAnalyseF runs CalcInfluencesF and shows the window non-modally.
+        ok = net.EinflussAnalyseF()
+        Console.WriteLine("EinflussAnalyseF: " & ok)
+        If Not ok Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        Dim i, j As Integer
+        For j = 1 To net.OutputNodeCount
+            Console.WriteLine(net.OutputNodeNames(j))
+            For i = 1 To net.InputNodeCount
+                Console.WriteLine(String.Format("  {0}: influence {1:0.0000}, abs. influence {2:0.0000}, norm. influence {3:0.0000}",
+                    net.InputNodeNames(i), net.Influence(i, j), net.InfluenceAbs(i, j), net.NormInfluence(i, j)))
+            Next
+        Next
+        Do While System.Windows.Forms.Application.OpenForms.Count > 0
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
         Return 0
     End Function
 

@@ -1,0 +1,52 @@
+''' <summary>
+''' J8 and J9: influences through influ.exe and the influence window.
+''' </summary>
+Public Class InfluenceTests
+
+    <Fact>
+    Public Sub Influences_RankAndSignsFollowTheData()
+        ' demo.pat: dy/dx1 = 6 * x1 (about 3 on average), dy/dx2 = -1.5
+        Dim net As NNToolNet = Trainiert("demo.pat", 0, 4)
+        Assert.True(net.CalcInfluencesF(), net.NNErrorMessage)
+        Assert.Equal("x1", net.InputNodeNames(1))
+        Assert.Equal("x2", net.InputNodeNames(2))
+        Assert.True(net.InfluenceAbs(1, 1) > 1.5 * net.InfluenceAbs(2, 1), net.InfluenceAbs(1, 1) & " / " & net.InfluenceAbs(2, 1))
+        Assert.True(net.Influence(1, 1) > 0)
+        Assert.True(net.Influence(2, 1) < 0)
+    End Sub
+
+    <Fact>
+    Public Sub EinflussAnalyse_ShowsTableAndChart()
+        Dim net As NNToolNet = Trainiert("demo.pat", 0, 4)
+        Assert.True(net.EinflussAnalyseF(), net.NNErrorMessage)
+        Dim form As Form = Application.OpenForms.OfType(Of Form)().Single(Function(f) f.Name = "EinflussAnalyseForm")
+        Try
+            Dim tabelle As DataGridView = CType(form.Controls.Find("DGV1", True)(0), DataGridView)
+            Assert.Equal(net.InputNodeCount, tabelle.RowCount)
+            For i As Integer = 1 To 2
+                Assert.Equal(net.InputNodeNames(i), tabelle.Rows(i - 1).Cells(1).Value)
+                Assert.Equal(net.Influence(i, 1).ToString("F3"), tabelle.Rows(i - 1).Cells(3).Value)
+                Assert.Equal(net.InfluenceAbs(i, 1).ToString("F3"), tabelle.Rows(i - 1).Cells(4).Value)
+            Next
+            Assert.NotNull(CType(form.Controls.Find("PictureBox1", True)(0), PictureBox).Image)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EinflussAnalyse_WithoutNetOrRecords_FailsWithMessage151()
+        Dim meldung As String = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "all_labels.lanx"))(151).Split(";"c)(3)
+        Dim leer As New NNToolNet
+        Assert.False(leer.EinflussAnalyseF())
+        Assert.Equal(meldung, leer.NNErrorMessage)
+
+        ' influ.exe fails without the records of the .ptp: no exception, False, no window.
+        Dim net As NNToolNet = Trainiert("demo.pat", 0, 4)
+        File.Delete(Path.Combine(net.path, net.applicationname & ".ptp"))
+        Assert.False(net.EinflussAnalyseF())
+        Assert.Equal(meldung, net.NNErrorMessage)
+        Assert.Empty(Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Name = "EinflussAnalyseForm"))
+    End Sub
+
+End Class
