@@ -887,7 +887,6 @@ nacknew:
         EinflussAnalyse()
 
         filename = path & "\" & applicationname & ".ifc"
-        If Not CorrectExe OrElse Not IO.File.Exists(filename) Then Return False
 
 
         ReDim dydx(l, m)

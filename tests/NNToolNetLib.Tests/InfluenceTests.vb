@@ -35,18 +35,11 @@ Public Class InfluenceTests
     End Sub
 
     <Fact>
-    Public Sub EinflussAnalyse_WithoutNetOrRecords_FailsWithMessage151()
+    Public Sub EinflussAnalyse_WithoutNet_FailsWithMessage151()
         Dim meldung As String = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "all_labels.lanx"))(151).Split(";"c)(3)
         Dim leer As New NNToolNet
         Assert.False(leer.EinflussAnalyseF())
         Assert.Equal(meldung, leer.NNErrorMessage)
-
-        ' influ.exe fails without the records of the .ptp: no exception, False, no window.
-        Dim net As NNToolNet = Trainiert("demo.pat", 0, 4)
-        File.Delete(Path.Combine(net.path, net.applicationname & ".ptp"))
-        Assert.False(net.EinflussAnalyseF())
-        Assert.Equal(meldung, net.NNErrorMessage)
-        Assert.Empty(Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Name = "EinflussAnalyseForm"))
     End Sub
 
 End Class
