@@ -9,6 +9,7 @@ Module Program
             Console.WriteLine("usage: NNToolDemo open <file.pat> [output column ...]")
             Console.WriteLine("       NNToolDemo train <file.pat> <test set mode 0-3> [output column ...]")
             Console.WriteLine("       NNToolDemo eval <file.dsc> <v1;v2;...>")
+            Console.WriteLine("       NNToolDemo inputopt <file.pat> [output column ...]")
             Return 2
         End If
         Select Case args(0)
@@ -21,6 +22,8 @@ Module Program
                 Return 0
             Case "eval"
                 Return Auswerten(args)
+            Case "inputopt"
+                Return InputOptimierung(args)
         End Select
         Console.WriteLine("unknown verb: " & args(0))
         Return 2
@@ -105,6 +108,33 @@ Module Program
         For i = 1 To net.OutputCount
             Console.WriteLine("  " & net.OutputNames(i) & " = " & net.NetOutput(i))
         Next
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Trains a net on the data file (test set mode 0) and opens the input optimisation window; waits
+    ''' until the window is closed.
+    ''' </summary>
+    Function InputOptimierung(ByVal args() As String) As Integer
+        Dim net As New NNToolNet
+        If Not net.NNOpenPatfileF(IO.Path.GetFullPath(args(1))) Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        Ausgaenge(net, args, 2)
+        Dim ok As Boolean = net.LernenF()
+        Console.WriteLine("LernenF: " & ok)
+        If ok Then ok = net.InputOptimization()
+        Console.WriteLine("InputOptimization: " & ok)
+        If Not ok Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        ' The library shows its window non-modally: run the message loop until it is closed.
+        While System.Windows.Forms.Application.OpenForms.Count > 0
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
         Return 0
     End Function
 
