@@ -11,20 +11,21 @@ Module Program
             Console.WriteLine("       NNToolDemo eval <file.dsc> <v1;v2;...>")
             Console.WriteLine("       NNToolDemo docu <file.pat> [output column ...]")
             Console.WriteLine("       NNToolDemo influence <file.pat> [output column ...]")
+            Console.WriteLine("       NNToolDemo inputopt <file.pat> [output column ...]")
             Return 2
         End If
         Select Case args(0)
             Case "open"
                 Return Oeffnen(args)
             Case "train"
-                Dim net As NNToolNet = Lernen(args)
+                Dim net As NNToolNet = Lernen(args(1), CInt(args(2)), args, 3)
                 If net Is Nothing Then Return 1
                 Statistik(net)
                 Return 0
             Case "eval"
                 Return Auswerten(args)
             Case "docu"
-                Dim net As NNToolNet = Lernen({args(0), args(1), "0"}.Concat(args.Skip(2)).ToArray())
+                Dim net As NNToolNet = Lernen(args(1), 0, args, 2)
                 If net Is Nothing Then Return 1
                 Dim ok As Boolean = net.Autodocu()
                 Console.WriteLine("Autodocu: " & ok & " " & net.NNErrorMessage)
@@ -32,6 +33,8 @@ Module Program
                 Return If(ok, 0, 1)
             Case "influence"
                 Return Einfluesse(args)
+            Case "inputopt"
+                Return InputOptimierung(args)
         End Select
         Console.WriteLine("unknown verb: " & args(0))
         Return 2
@@ -62,16 +65,17 @@ Module Program
     End Function
 
     ''' <summary>
-    ''' Opens a data file, sets the outputs and the test set mode and trains; Nothing when it fails.
+    ''' Opens a data file, marks the columns args(ab..) as outputs, sets the test set mode and
+    ''' trains; Nothing when it fails.
     ''' </summary>
-    Function Lernen(ByVal args() As String) As NNToolNet
+    Function Lernen(ByVal datei As String, ByVal modus As Integer, ByVal args() As String, ByVal ab As Integer) As NNToolNet
         Dim net As New NNToolNet
-        If Not net.NNOpenPatfileF(IO.Path.GetFullPath(args(1))) Then
+        If Not net.NNOpenPatfileF(IO.Path.GetFullPath(datei)) Then
             Console.WriteLine(net.NNErrorMessage)
             Return Nothing
         End If
-        Ausgaenge(net, args, 3)
-        net.TestSetMode = CInt(args(2))
+        Ausgaenge(net, args, ab)
+        net.TestSetMode = modus
         Dim ok As Boolean = net.LernenF()
         Console.WriteLine("LernenF: " & ok)
         If Not ok Then
@@ -124,20 +128,10 @@ Module Program
     ''' influences of every input node on every output node and waits until the window is closed.
     ''' </summary>
     Function Einfluesse(ByVal args() As String) As Integer
-        Dim net As New NNToolNet
-        If Not net.NNOpenPatfileF(IO.Path.GetFullPath(args(1))) Then
-            Console.WriteLine(net.NNErrorMessage)
-            Return 1
-        End If
-        Ausgaenge(net, args, 2)
-        Dim ok As Boolean = net.LernenF()
-        Console.WriteLine("LernenF: " & ok)
-        If Not ok Then
-            Console.WriteLine(net.NNErrorMessage)
-            Return 1
-        End If
+        Dim net As NNToolNet = Lernen(args(1), 0, args, 2)
+        If net Is Nothing Then Return 1
         ' EinflussAnalyseF runs CalcInfluencesF and shows the window non-modally.
-        ok = net.EinflussAnalyseF()
+        Dim ok As Boolean = net.EinflussAnalyseF()
         Console.WriteLine("EinflussAnalyseF: " & ok)
         If Not ok Then
             Console.WriteLine(net.NNErrorMessage)
@@ -151,12 +145,36 @@ Module Program
                     net.InputNodeNames(i), net.Influence(i, j), net.InfluenceAbs(i, j), net.NormInfluence(i, j)))
             Next
         Next
-        Do While System.Windows.Forms.Application.OpenForms.Count > 0
-            System.Windows.Forms.Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Loop
+        FensterOffen()
         Return 0
     End Function
+
+    ''' <summary>
+    ''' Trains a net on the data file (test set mode 0) and opens the input optimisation window; waits
+    ''' until the window is closed.
+    ''' </summary>
+    Function InputOptimierung(ByVal args() As String) As Integer
+        Dim net As NNToolNet = Lernen(args(1), 0, args, 2)
+        If net Is Nothing Then Return 1
+        Dim ok As Boolean = net.InputOptimization()
+        Console.WriteLine("InputOptimization: " & ok)
+        If Not ok Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        FensterOffen()
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' The library shows its windows non-modally: runs the message loop until the last one is closed.
+    ''' </summary>
+    Sub FensterOffen()
+        While System.Windows.Forms.Application.OpenForms.Count > 0
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
 
     ''' <summary>
     ''' Marks the columns args(ab..) as outputs, or the last column when none is given.
