@@ -9,6 +9,7 @@ Module Program
             Console.WriteLine("usage: NNToolDemo open <file.pat> [output column ...]")
             Console.WriteLine("       NNToolDemo train <file.pat> <test set mode 0-3> [output column ...]")
             Console.WriteLine("       NNToolDemo eval <file.dsc> <v1;v2;...>")
+            Console.WriteLine("       NNToolDemo results <file.pat> [output column ...]")
             Return 2
         End If
         Select Case args(0)
@@ -21,6 +22,8 @@ Module Program
                 Return 0
             Case "eval"
                 Return Auswerten(args)
+            Case "results"
+                Return Ergebnisse(args)
         End Select
         Console.WriteLine("unknown verb: " & args(0))
         Return 2
@@ -105,6 +108,31 @@ Module Program
         For i = 1 To net.OutputCount
             Console.WriteLine("  " & net.OutputNames(i) & " = " & net.NetOutput(i))
         Next
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Trains a net on the data file with the default settings and shows the training results window; waits
+    ''' until the user has closed it and the plot windows opened from it.
+    ''' </summary>
+    Function Ergebnisse(ByVal args() As String) As Integer
+        Dim net As New NNToolNet
+        If Not net.NNOpenPatfileF(IO.Path.GetFullPath(args(1))) Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        Ausgaenge(net, args, 2)
+        Dim ok As Boolean = net.LernenF() AndAlso net.ShowTrainingResults()
+        Console.WriteLine("ShowTrainingResults: " & ok)
+        If Not ok Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        ' The library shows its windows non-modally, so the host keeps them running itself.
+        While System.Windows.Forms.Application.OpenForms.Count > 0
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
         Return 0
     End Function
 
