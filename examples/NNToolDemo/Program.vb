@@ -12,6 +12,7 @@ Module Program
             Console.WriteLine("       NNToolDemo docu <file.pat> [output column ...]")
             Console.WriteLine("       NNToolDemo influence <file.pat> [output column ...]")
             Console.WriteLine("       NNToolDemo inputopt <file.pat> [output column ...]")
+            Console.WriteLine("       NNToolDemo results <file.pat> [output column ...]")
             Return 2
         End If
         Select Case args(0)
@@ -35,6 +36,8 @@ Module Program
                 Return Einfluesse(args)
             Case "inputopt"
                 Return InputOptimierung(args)
+            Case "results"
+                Return Ergebnisse(args)
         End Select
         Console.WriteLine("unknown verb: " & args(0))
         Return 2
@@ -158,6 +161,23 @@ Module Program
         If net Is Nothing Then Return 1
         Dim ok As Boolean = net.InputOptimization()
         Console.WriteLine("InputOptimization: " & ok)
+        If Not ok Then
+            Console.WriteLine(net.NNErrorMessage)
+            Return 1
+        End If
+        FensterOffen()
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Trains a net on the data file (test set mode 0) and shows the training results window; waits
+    ''' until the user has closed it and the plot windows opened from it.
+    ''' </summary>
+    Function Ergebnisse(ByVal args() As String) As Integer
+        Dim net As NNToolNet = Lernen(args(1), 0, args, 2)
+        If net Is Nothing Then Return 1
+        Dim ok As Boolean = net.ShowTrainingResults()
+        Console.WriteLine("ShowTrainingResults: " & ok)
         If Not ok Then
             Console.WriteLine(net.NNErrorMessage)
             Return 1
