@@ -24,6 +24,33 @@ Public Class DocuTests
     End Sub
 
     <Fact>
+    Public Sub LearnSetExport_WritesOneRowPerLearnRecord()
+        Dim net As NNToolNet = Trainiert("demo.pat", 0, 4)
+        ' A workbook made here belongs to the same running Excel as the export's.
+        Dim excel As Object = CreateObject("excel.sheet").Application
+        Dim daten() As String = File.ReadAllLines(Path.Combine(net.path, "demo.pat"))
+        Try
+            Assert.True(net.ShowTrainingResults(), net.NNErrorMessage)
+            Dim fenster As Form = Application.OpenForms.OfType(Of Form)().Single(Function(f) f.Name = "TrainingResultsForm")
+            CType(fenster.Controls.Find("ButtonLernExcel", True)(0), Button).PerformClick()
+            Dim blatt As Object = excel.ActiveSheet
+            Assert.StartsWith("y", CStr(blatt.Cells(1, 1).Value))
+            ' Test set mode 0 tests every 5th record: sheet rows 2 to 5 are records 1 to 4, row 6 is
+            ' record 6.
+            Assert.Equal(daten(1).Split(";"c)(3), blatt.Cells(2, 1).Value)
+            Assert.Equal(daten(4).Split(";"c)(3), blatt.Cells(5, 1).Value)
+            Assert.Equal(daten(6).Split(";"c)(3), blatt.Cells(6, 1).Value)
+            Assert.InRange(CDbl(blatt.Cells(2, 2).Value), 2.5, 3.2)
+            Assert.NotNull(blatt.Cells(net.LernSetCounts(1) + 1, 1).Value)
+            Assert.Null(blatt.Cells(net.LernSetCounts(1) + 2, 1).Value)
+        Finally
+            For Each f As Form In Application.OpenForms.OfType(Of Form)().ToList()
+                f.Close()
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Autodocu_WithoutNet_ReturnsFalse()
         Assert.False(New NNToolNet().Autodocu())
     End Sub
