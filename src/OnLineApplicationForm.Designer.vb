@@ -823,6 +823,7 @@ Partial Class OnLineApplicationForm
         '
         'DGV5
         '
+        Me.DGV5.AllowUserToAddRows = False
         Me.DGV5.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
@@ -1047,7 +1048,7 @@ Partial Class OnLineApplicationForm
         Me.GroupBox9.TabIndex = 2
         Me.GroupBox9.TabStop = False
         Me.GroupBox9.Text = "Simulation"
-        Me.GroupBox9.Visible = False
+        Me.GroupBox9.Visible = True
         '
         'TextBox7
         '

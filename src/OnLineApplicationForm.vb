@@ -792,8 +792,8 @@ Fehler:
             For i = 1 To inpanz
                 Me.DGV4.Rows(i - 1).Cells(0).Value = i
                 Me.DGV4.Rows(i - 1).Cells(1).Value = .InputNames(1, i)
-                Me.DGV4.Rows(i - 1).Cells(2).Value = Sformat(CDbl(.MultiNetInput(i)), 3)
-                Me.DGV4.Rows(i - 1).Cells(3).Value = Sformat(CDbl(.xinp(i)), 3)
+                Me.DGV4.Rows(i - 1).Cells(2).Value = If(IsNumeric(.MultiNetInput(i)), Sformat(CDbl(.MultiNetInput(i)), 3), .MultiNetInput(i))
+                Me.DGV4.Rows(i - 1).Cells(3).Value = If(IsNumeric(.xinp(i)), Sformat(CDbl(.xinp(i)), 3), .xinp(i))
                 Me.DGV4.Rows(i - 1).Cells(3).Style.BackColor = Color.White
             Next i
             ' Rows of inputs used as manipulated variables are marked green. StellGroesseZuord

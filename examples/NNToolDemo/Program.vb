@@ -9,6 +9,7 @@ Module Program
             Console.WriteLine("usage: NNToolDemo open <file.pat> [output column ...]")
             Console.WriteLine("       NNToolDemo train <file.pat> <test set mode 0-3> [output column ...]")
             Console.WriteLine("       NNToolDemo eval <file.dsc> <v1;v2;...>")
+            Console.WriteLine("       NNToolDemo online <file.mna> <v1;v2;...> [--show]")
             Return 2
         End If
         Select Case args(0)
@@ -21,6 +22,8 @@ Module Program
                 Return 0
             Case "eval"
                 Return Auswerten(args)
+            Case "online"
+                Return Online(args)
         End Select
         Console.WriteLine("unknown verb: " & args(0))
         Return 2
@@ -105,6 +108,49 @@ Module Program
         For i = 1 To net.OutputCount
             Console.WriteLine("  " & net.OutputNames(i) & " = " & net.NetOutput(i))
         Next
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Loads an online application, prints its nets and variables, evaluates one record (the
+    ''' columns of its input file), runs one controller step on it and, with --show, shows the
+    ''' window until it is closed.
+    ''' </summary>
+    Function Online(ByVal args() As String) As Integer
+        Dim cs As New NNControlServer
+        Dim ok As Boolean = cs.NNCSLoad(IO.Path.GetFullPath(args(1)))
+        Console.WriteLine("NNCSLoad: " & ok)
+        If Not ok Then
+            Console.WriteLine(cs.ErrorMessage)
+            Return 1
+        End If
+        Dim i As Integer
+        For i = 1 To cs.NetCount
+            Console.WriteLine("  net " & i & ": " & cs.NetName(i))
+        Next
+        For i = 1 To cs.InputVariablesCount
+            Console.WriteLine("  input " & i & ": " & cs.InputVariableName(i))
+        Next
+        For i = 1 To cs.ManipulatedVariablesCount
+            Console.WriteLine(String.Format("  manipulated variable {0}: {1} (input {2}, shift {3})", i, cs.ManipulatedVariableName(i), cs.ManipulatedVariableInputIndex(i), cs.ManipulatedVariableShift(i)))
+        Next
+        For i = 1 To cs.TargetVariablesCount
+            Console.WriteLine("  target " & i & ": setpoint in file column " & cs.TargetVariableFileIndex(i))
+        Next
+        Console.WriteLine("input file: " & cs.ControllerInputFile)
+        cs.EvaluateRecord = args(2)
+        For i = 1 To cs.PredictedVariablesCount
+            Console.WriteLine("  " & cs.PredictedVariableName(i) & " = " & cs.PredictedVariable(i))
+        Next
+        cs.TransferRecord = args(2)
+        For i = 1 To cs.ManipulatedVariablesCount
+            Console.WriteLine("  " & cs.ManipulatedVariableName(i) & " -> " & cs.ManipulatedVariable(i))
+        Next
+        Console.WriteLine("control error: " & cs.ControlError & " %")
+        If args.Length > 3 AndAlso args(3) = "--show" Then
+            cs.Display()
+            System.Windows.Forms.Application.Run(System.Windows.Forms.Application.OpenForms(0))
+        End If
         Return 0
     End Function
 

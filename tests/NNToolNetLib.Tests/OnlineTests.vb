@@ -1,0 +1,120 @@
+''' <summary>
+''' J13 to J16: the online application through NNControlServer: loading, evaluating a record,
+''' the controller step, the window and its simulation.
+''' </summary>
+Public Class OnlineTests
+
+    ''' <summary>
+    ''' data/online.mna (written on another machine, so its paths point nowhere here) with its files
+    ''' beside it: net demo (x1;x2;typ -> y), the user module umrechnung (u = y) and net stufe
+    ''' (u -> z), both nets trained in this run. The register takes the records of prozess.pat
+    ''' (x1;x2;typ;z;zsoll); the controller sets x1 within 0..1 so that z meets zsoll.
+    ''' </summary>
+    Private Shared Function Anwendung() As String
+        Dim ordner As String = Trainiert("demo.pat", 0, 4).path
+        For Each datei As String In Directory.GetFiles(Trainiert("stufe.pat", 0, 2).path)
+            File.Copy(datei, Path.Combine(ordner, Path.GetFileName(datei)))
+        Next
+        For Each name As String In {"online.mna", "umrechnung.mod", "prozess.pat"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name), Path.Combine(ordner, name))
+        Next
+        Return Path.Combine(ordner, "online.mna")
+    End Function
+
+    <Fact>
+    Public Sub Load_TakesNetsAndVariablesFromTheFile()
+        Dim cs As New NNControlServer
+        Assert.True(cs.NNCSLoad(Anwendung()), cs.ErrorMessage)
+        Assert.Equal(3, cs.NetCount)
+        Assert.EndsWith("\demo", cs.NetName(1))
+        Assert.EndsWith("\umrechnung", cs.NetName(2))
+        Assert.EndsWith("\stufe", cs.NetName(3))
+        Assert.Equal({"x1", "x2", "typ"}, Enumerable.Range(1, cs.InputVariablesCount).Select(Function(i) cs.InputVariableName(i)))
+        Assert.Equal(1, cs.PredictedVariablesCount)
+        Assert.Equal("z", cs.PredictedVariableName(1))
+        Assert.Equal(1, cs.ManipulatedVariablesCount)
+        Assert.Equal("x1", cs.ManipulatedVariableName(1))
+        Assert.Equal(1, cs.ManipulatedVariableShift(1))
+        Assert.Equal(1, cs.TargetVariablesCount)
+        Assert.Equal(5, cs.TargetVariableFileIndex(1))
+        ' Files that are not where the application names them are taken from its folder.
+        Assert.EndsWith("\prozess.pat", cs.ControllerInputFile)
+    End Sub
+
+    <Fact>
+    Public Sub Load_MissingFile_ReturnsFalseWithMessage()
+        Dim cs As New NNControlServer
+        Assert.False(cs.NNCSLoad(Path.Combine(Path.GetTempPath(), "fehlt_nicht_da.mna")))
+        Assert.False(String.IsNullOrEmpty(cs.ErrorMessage))
+    End Sub
+
+    <Fact>
+    Public Sub EvaluateRecord_PredictsWhatTheNetsGiveInTurn()
+        Dim mna As String = Anwendung()
+        Dim cs As New NNControlServer
+        Assert.True(cs.NNCSLoad(mna))
+        cs.EvaluateRecord = "0.5;0.3;A;2.15;2.6"
+
+        Dim a As New NNToolNet, b As New NNToolNet
+        Assert.True(a.NNLoadF(Path.Combine(Path.GetDirectoryName(mna), "demo.dsc")))
+        Assert.True(b.NNLoadF(Path.Combine(Path.GetDirectoryName(mna), "stufe.dsc")))
+        a.NetInput(1) = "0.5" : a.NetInput(2) = "0.3" : a.NetInput(3) = "A"
+        Assert.True(a.NetEvalF())
+        b.NetInput(1) = a.NetOutput(1)
+        Assert.True(b.NetEvalF())
+        Assert.Equal(CDbl(b.NetOutput(1)), cs.PredictedVariable(1))
+        Assert.Equal(0.5, cs.InputVariable(1))
+        ' No offset before the first controller step.
+        Assert.Equal(cs.PredictedVariable(1), cs.PredCorrVariable(1))
+    End Sub
+
+    <Fact>
+    Public Sub TransferRecord_SetsManipulatedVariableTowardTarget()
+        Dim cs As New NNControlServer
+        Assert.True(cs.NNCSLoad(Anwendung()))
+        ' At x1 = 0.5 the nets give z near 2.2: a setpoint of 1.9 needs a smaller x1.
+        cs.TransferRecord = "0.5;0.3;A;2.15;1.9"
+        Assert.InRange(cs.ManipulatedVariable(1), 0.1, 0.45)
+        Assert.InRange(cs.ControlError, 0, 1)
+        Assert.Equal(1, cs.ActualRecordShift)
+        ' 9 lies beyond what x1 can reach: it stops at its maximum and the error stays large.
+        cs.TransferRecord = "0.5;0.3;A;2.15;9"
+        Assert.Equal(1, cs.ManipulatedVariable(1))
+        Assert.True(cs.ControlError > 10, "ControlError " & cs.ControlError)
+    End Sub
+
+    <Fact>
+    Public Sub Display_ShowsWindowAndSimulatesTheInputFile()
+        Dim mna As String = Anwendung()
+        Dim cs As New NNControlServer
+        Assert.True(cs.NNCSLoad(mna))
+        cs.Display()
+        Dim f As Form = Application.OpenForms(0)
+        Try
+            Assert.Equal("Online Application", f.Text)
+            cs.DisplayLanguage = 3
+            Assert.Equal("Online-Anwendung", f.Text)
+            cs.DisplayLanguage = 4
+            Assert.Equal("Online Application", f.Text)
+            Assert.Equal("x1", CType(f.Controls.Find("DGV7", True)(0), DataGridView).Rows(0).Cells(1).Value)
+
+            ' Start on the last tab page runs the records of prozess.pat through the controller.
+            CType(f.Controls.Find("TabControl1", True)(0), TabControl).SelectedIndex = 4
+            f.Controls.Find("TextBox7", True)(0).Text = "10"
+            CType(f.Controls.Find("Button22", True)(0), Button).PerformClick()
+            ' At the end the counter shows the records read, the one past the last included.
+            Dim ende As DateTime = DateTime.Now.AddSeconds(20)
+            Do Until f.Controls.Find("TextBox10", True)(0).Text = "7" OrElse DateTime.Now > ende
+                Application.DoEvents()
+                Threading.Thread.Sleep(5)
+            Loop
+        Finally
+            f.Close()
+        End Try
+        Dim zeilen() As String = File.ReadAllLines(Path.Combine(Path.GetDirectoryName(mna), "prozess_output.txt"))
+        Assert.Equal("x1;x2;typ;z;zsoll;z (prediction);x1 (manipulated)", zeilen(0))
+        Assert.Equal(7, zeilen.Length)
+        Assert.Equal(7, zeilen(6).Split(";"c).Length)
+    End Sub
+
+End Class
