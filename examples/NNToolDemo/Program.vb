@@ -149,7 +149,7 @@ Module Program
         Console.WriteLine("control error: " & cs.ControlError & " %")
         If args.Length > 3 AndAlso args(3) = "--show" Then
             cs.Display()
-            System.Windows.Forms.Application.Run(System.Windows.Forms.Application.OpenForms(0))
+            System.Windows.Forms.Application.Run(System.Windows.Forms.Application.OpenForms("OnLineApplicationForm"))
         End If
         Return 0
     End Function

@@ -8,7 +8,7 @@ Public Class OnlineTests
     ''' data/online.mna (written on another machine, so its paths point nowhere here) with its files
     ''' beside it: net demo (x1;x2;typ -> y), the user module umrechnung (u = y) and net stufe
     ''' (u -> z), both nets trained in this run. The register takes the records of prozess.pat
-    ''' (x1;x2;typ;z;zsoll); the controller sets x1 within 0..1 so that z meets zsoll.
+    ''' (zeit;x1;x2;typ;z;zsoll); the controller sets x2 within 0..1 so that z meets zsoll.
     ''' </summary>
     Private Shared Function Anwendung() As String
         Dim ordner As String = Trainiert("demo.pat", 0, 4).path
@@ -33,10 +33,10 @@ Public Class OnlineTests
         Assert.Equal(1, cs.PredictedVariablesCount)
         Assert.Equal("z", cs.PredictedVariableName(1))
         Assert.Equal(1, cs.ManipulatedVariablesCount)
-        Assert.Equal("x1", cs.ManipulatedVariableName(1))
+        Assert.Equal("x2", cs.ManipulatedVariableName(1))
         Assert.Equal(1, cs.ManipulatedVariableShift(1))
         Assert.Equal(1, cs.TargetVariablesCount)
-        Assert.Equal(5, cs.TargetVariableFileIndex(1))
+        Assert.Equal(6, cs.TargetVariableFileIndex(1))
         ' Files that are not where the application names them are taken from its folder.
         Assert.EndsWith("\prozess.pat", cs.ControllerInputFile)
     End Sub
@@ -53,7 +53,7 @@ Public Class OnlineTests
         Dim mna As String = Anwendung()
         Dim cs As New NNControlServer
         Assert.True(cs.NNCSLoad(mna))
-        cs.EvaluateRecord = "0.5;0.3;A;2.15;2.6"
+        cs.EvaluateRecord = "1;0.5;0.3;A;2.15;2"
 
         Dim a As New NNToolNet, b As New NNToolNet
         Assert.True(a.NNLoadF(Path.Combine(Path.GetDirectoryName(mna), "demo.dsc")))
@@ -72,14 +72,14 @@ Public Class OnlineTests
     Public Sub TransferRecord_SetsManipulatedVariableTowardTarget()
         Dim cs As New NNControlServer
         Assert.True(cs.NNCSLoad(Anwendung()))
-        ' At x1 = 0.5 the nets give z near 2.2: a setpoint of 1.9 needs a smaller x1.
-        cs.TransferRecord = "0.5;0.3;A;2.15;1.9"
-        Assert.InRange(cs.ManipulatedVariable(1), 0.1, 0.45)
+        ' At x2 = 0.3 the nets give z near 2.15: a setpoint of 2 needs a larger x2.
+        cs.TransferRecord = "1;0.5;0.3;A;2.15;2"
+        Assert.InRange(cs.ManipulatedVariable(1), 0.4, 0.7)
         Assert.InRange(cs.ControlError, 0, 1)
         Assert.Equal(1, cs.ActualRecordShift)
-        ' 9 lies beyond what x1 can reach: it stops at its maximum and the error stays large.
-        cs.TransferRecord = "0.5;0.3;A;2.15;9"
-        Assert.Equal(1, cs.ManipulatedVariable(1))
+        ' 9 lies beyond what x2 can reach: it stops at its minimum and the error stays large.
+        cs.TransferRecord = "2;0.5;0.3;A;2.15;9"
+        Assert.Equal(0, cs.ManipulatedVariable(1))
         Assert.True(cs.ControlError > 10, "ControlError " & cs.ControlError)
     End Sub
 
@@ -89,14 +89,14 @@ Public Class OnlineTests
         Dim cs As New NNControlServer
         Assert.True(cs.NNCSLoad(mna))
         cs.Display()
-        Dim f As Form = Application.OpenForms(0)
+        Dim f As Form = Application.OpenForms("OnLineApplicationForm")
         Try
             Assert.Equal("Online Application", f.Text)
             cs.DisplayLanguage = 3
             Assert.Equal("Online-Anwendung", f.Text)
             cs.DisplayLanguage = 4
             Assert.Equal("Online Application", f.Text)
-            Assert.Equal("x1", CType(f.Controls.Find("DGV7", True)(0), DataGridView).Rows(0).Cells(1).Value)
+            Assert.Equal("x2", CType(f.Controls.Find("DGV7", True)(0), DataGridView).Rows(0).Cells(1).Value)
 
             ' Start on the last tab page runs the records of prozess.pat through the controller.
             CType(f.Controls.Find("TabControl1", True)(0), TabControl).SelectedIndex = 4
@@ -112,9 +112,9 @@ Public Class OnlineTests
             f.Close()
         End Try
         Dim zeilen() As String = File.ReadAllLines(Path.Combine(Path.GetDirectoryName(mna), "prozess_output.txt"))
-        Assert.Equal("x1;x2;typ;z;zsoll;z (prediction);x1 (manipulated)", zeilen(0))
+        Assert.Equal("zeit;x1;x2;typ;z;zsoll;z (prediction);x2 (manipulated)", zeilen(0))
         Assert.Equal(7, zeilen.Length)
-        Assert.Equal(7, zeilen(6).Split(";"c).Length)
+        Assert.Equal(8, zeilen(6).Split(";"c).Length)
     End Sub
 
 End Class
