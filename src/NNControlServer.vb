@@ -136,11 +136,11 @@ Public Class NNControlServer
         End Get
     End Property
     ''' <summary>
-    ''' Shows the form without blocking, like the library's other windows; the host keeps its
-    ''' message loop running. Closing the form disposes it, so Display works once per server.
+    ''' Blocks until the user closes the form. A form shown with ShowDialog is hidden rather than
+    ''' disposed when closed, so Display can be called again on the same instance.
     ''' </summary>
     Public Sub Display()
-        OnlineAF.Show()
+        OnlineAF.ShowDialog()
     End Sub
     ''' <summary>
     ''' Sets the language variable, which lives outside this class, before relabelling. Keep this

@@ -88,29 +88,44 @@ Public Class OnlineTests
         Dim mna As String = Anwendung()
         Dim cs As New NNControlServer
         Assert.True(cs.NNCSLoad(mna))
+        ' Display is modal: a timer works the window from inside its message loop and closes it.
+        Dim titel As New List(Of String)
+        Dim stellgroesse As Object = Nothing
+        Dim fehler As Exception = Nothing
+        Dim ende As DateTime = DateTime.MaxValue
+        Dim uhr As New Timer With {.Interval = 50}
+        AddHandler uhr.Tick,
+            Sub()
+                Dim f As Form = Application.OpenForms("OnLineApplicationForm")
+                Try
+                    If ende = DateTime.MaxValue Then
+                        ende = DateTime.Now.AddSeconds(20)
+                        titel.Add(f.Text)
+                        cs.DisplayLanguage = 3
+                        titel.Add(f.Text)
+                        cs.DisplayLanguage = 4
+                        titel.Add(f.Text)
+                        stellgroesse = CType(f.Controls.Find("DGV7", True)(0), DataGridView).Rows(0).Cells(1).Value
+                        ' Start on the last tab page runs the records of prozess.pat through the controller.
+                        CType(f.Controls.Find("TabControl1", True)(0), TabControl).SelectedIndex = 4
+                        f.Controls.Find("TextBox7", True)(0).Text = "10"
+                        CType(f.Controls.Find("Button22", True)(0), Button).PerformClick()
+                        ' At the end the counter shows the records read, the one past the last included.
+                    ElseIf f.Controls.Find("TextBox10", True)(0).Text = "7" OrElse DateTime.Now > ende Then
+                        uhr.Stop()
+                        f.Close()
+                    End If
+                Catch ex As Exception
+                    fehler = ex
+                    uhr.Stop()
+                    f.Close()
+                End Try
+            End Sub
+        uhr.Start()
         cs.Display()
-        Dim f As Form = Application.OpenForms("OnLineApplicationForm")
-        Try
-            Assert.Equal("Online Application", f.Text)
-            cs.DisplayLanguage = 3
-            Assert.Equal("Online-Anwendung", f.Text)
-            cs.DisplayLanguage = 4
-            Assert.Equal("Online Application", f.Text)
-            Assert.Equal("x2", CType(f.Controls.Find("DGV7", True)(0), DataGridView).Rows(0).Cells(1).Value)
-
-            ' Start on the last tab page runs the records of prozess.pat through the controller.
-            CType(f.Controls.Find("TabControl1", True)(0), TabControl).SelectedIndex = 4
-            f.Controls.Find("TextBox7", True)(0).Text = "10"
-            CType(f.Controls.Find("Button22", True)(0), Button).PerformClick()
-            ' At the end the counter shows the records read, the one past the last included.
-            Dim ende As DateTime = DateTime.Now.AddSeconds(20)
-            Do Until f.Controls.Find("TextBox10", True)(0).Text = "7" OrElse DateTime.Now > ende
-                Application.DoEvents()
-                Threading.Thread.Sleep(5)
-            Loop
-        Finally
-            f.Close()
-        End Try
+        Assert.Null(fehler)
+        Assert.Equal({"Online Application", "Online-Anwendung", "Online Application"}, titel)
+        Assert.Equal("x2", stellgroesse)
         Dim zeilen() As String = File.ReadAllLines(Path.Combine(Path.GetDirectoryName(mna), "prozess_output.txt"))
         Assert.Equal("zeit;x1;x2;typ;z;zsoll;z (prediction);x2 (manipulated)", zeilen(0))
         Assert.Equal(7, zeilen.Length)
