@@ -36,9 +36,9 @@ Module Program
             Case "influence"
                 Return Einfluesse(args)
             Case "inputopt"
-                Return InputOptimierung(args)
+                Return Zeigen(args, "InputOptimization", Function(n) n.InputOptimization())
             Case "results"
-                Return Ergebnisse(args)
+                Return Zeigen(args, "ShowTrainingResults", Function(n) n.ShowTrainingResults())
             Case "online"
                 Return Online(args)
         End Select
@@ -156,31 +156,14 @@ Module Program
     End Function
 
     ''' <summary>
-    ''' Trains a net on the data file (test set mode 0) and opens the input optimisation window; waits
-    ''' until the window is closed.
+    ''' Trains a net on the data file (test set mode 0) and opens one of the library's windows
+    ''' with fenster; waits until the user has closed it and the windows opened from it.
     ''' </summary>
-    Function InputOptimierung(ByVal args() As String) As Integer
+    Function Zeigen(ByVal args() As String, ByVal name As String, ByVal fenster As Func(Of NNToolNet, Boolean)) As Integer
         Dim net As NNToolNet = Lernen(args(1), 0, args, 2)
         If net Is Nothing Then Return 1
-        Dim ok As Boolean = net.InputOptimization()
-        Console.WriteLine("InputOptimization: " & ok)
-        If Not ok Then
-            Console.WriteLine(net.NNErrorMessage)
-            Return 1
-        End If
-        FensterOffen()
-        Return 0
-    End Function
-
-    ''' <summary>
-    ''' Trains a net on the data file (test set mode 0) and shows the training results window; waits
-    ''' until the user has closed it and the plot windows opened from it.
-    ''' </summary>
-    Function Ergebnisse(ByVal args() As String) As Integer
-        Dim net As NNToolNet = Lernen(args(1), 0, args, 2)
-        If net Is Nothing Then Return 1
-        Dim ok As Boolean = net.ShowTrainingResults()
-        Console.WriteLine("ShowTrainingResults: " & ok)
+        Dim ok As Boolean = fenster(net)
+        Console.WriteLine(name & ": " & ok)
         If Not ok Then
             Console.WriteLine(net.NNErrorMessage)
             Return 1
