@@ -110,17 +110,6 @@ Friend Class TrainingResultsForm
         Return ComboBox1.SelectedIndex + 1
     End Function
 
-    ''' <summary>
-    ''' The plot forms draw from their first point on, so a set without records of the chosen
-    ''' output (cross-validation without test set) gets no plot.
-    ''' </summary>
-    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
-        ButtonScatterLern.Enabled = Net1.LernSetCounts(Ausgang) > 0
-        ButtonVerlaufLern.Enabled = ButtonScatterLern.Enabled
-        ButtonScatterTest.Enabled = Net1.TestSetCounts(Ausgang) > 0
-        ButtonVerlaufTest.Enabled = ButtonScatterTest.Enabled
-    End Sub
-
     Private Sub ButtonScatterLern_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonScatterLern.Click
         ScatterPlotFuellen(Ausgang, True).Show()
     End Sub

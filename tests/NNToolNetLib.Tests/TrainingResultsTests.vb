@@ -50,25 +50,6 @@ Public Class TrainingResultsTests
     End Sub
 
     <Fact>
-    Public Sub WithoutTestSet_TestSetPlotsAreOff()
-        ' Cross-validation without test set: every record learns.
-        Dim net As NNToolNet = DemoNetz()
-        net.Ausgang(4)
-        net.TestSetMode = 3 : net.NNCrossvalMode = 1
-        Try
-            Assert.True(net.LernenF(), net.NNErrorMessage)
-            Assert.True(net.ShowTrainingResults(), net.NNErrorMessage)
-            Assert.Equal(0, net.TestSetCounts(1))
-            Dim fenster As Form = Geoeffnet("TrainingResultsForm")
-            Assert.True(fenster.Controls.Find("ButtonVerlaufLern", True)(0).Enabled)
-            Assert.False(fenster.Controls.Find("ButtonScatterTest", True)(0).Enabled)
-            Assert.False(fenster.Controls.Find("ButtonVerlaufTest", True)(0).Enabled)
-        Finally
-            AlleSchliessen()
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub ShowTrainingResults_WithoutNet_FailsWithMessage()
         Dim net As New NNToolNet
         Assert.False(net.ShowTrainingResults())
