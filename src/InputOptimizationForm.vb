@@ -153,7 +153,6 @@ Friend Class InputOptimizationForm
                 If CBool(GridZuordnung.Rows(i - 1).Cells("F" & CStr(j)).Value) Then IOFix(i, j) = 1
             Next
         Next
-        InpOptForm = Me
         Me.Cursor = Cursors.WaitCursor
         With Optimizer
             .TotalSwitchOff = CheckBoxTotal.Checked

@@ -36,10 +36,9 @@ Public Class InfluenceTests
 
     <Fact>
     Public Sub EinflussAnalyse_WithoutNet_FailsWithMessage151()
-        Dim meldung As String = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "all_labels.lanx"))(151).Split(";"c)(3)
         Dim leer As New NNToolNet
         Assert.False(leer.EinflussAnalyseF())
-        Assert.Equal(meldung, leer.NNErrorMessage)
+        Assert.Equal(Label(151), leer.NNErrorMessage)
     End Sub
 
 End Class

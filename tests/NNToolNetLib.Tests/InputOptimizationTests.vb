@@ -77,7 +77,7 @@ Public Class InputOptimizationTests
     Public Sub WithoutNet_ReturnsFalseWithMessage()
         Dim net As New NNToolNet
         Assert.False(net.InputOptimization())
-        Assert.Equal("No net is loaded. Load or train a net first.", net.NNErrorMessage)
+        Assert.Equal(Label(151), net.NNErrorMessage)
         Assert.Null(Fenster())
     End Sub
 

@@ -38,6 +38,13 @@ Friend Module TestData
         Return net
     End Function
 
+    ''' <summary>
+    ''' The English text of label n, as the host's all_labels.lanx holds it.
+    ''' </summary>
+    Friend Function Label(ByVal n As Integer) As String
+        Return File.ReadLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "all_labels.lanx")).ElementAt(n).Split(";"c)(3)
+    End Function
+
     Friend Function DscDatei(ByVal net As NNToolNet) As String
         Return Path.Combine(net.path, net.applicationname & ".dsc")
     End Function

@@ -53,8 +53,7 @@ Public Class TrainingResultsTests
     Public Sub ShowTrainingResults_WithoutNet_FailsWithMessage()
         Dim net As New NNToolNet
         Assert.False(net.ShowTrainingResults())
-        Dim label151 As String = File.ReadLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "all_labels.lanx")).ElementAt(151).Split(";"c)(3)
-        Assert.Equal(label151, net.NNErrorMessage)
+        Assert.Equal(Label(151), net.NNErrorMessage)
         Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) f.Name = "TrainingResultsForm")
     End Sub
 

@@ -22,7 +22,7 @@ Public Class TrainingTests
         Assert.True(net.NNOpenPatfileF(datei))
         net.Ausgang(4)
         Assert.False(net.LernenF())
-        Assert.Contains("records", net.NNErrorMessage)
+        Assert.Equal(Label(168), net.NNErrorMessage)
     End Sub
 
     <Fact>
