@@ -61,30 +61,29 @@ Friend Module ModuleCommonVariables
     Friend Function ScatterPlotFuellen(ByVal q As Integer, ByVal Lernset As Boolean) As ScatterPlotForm
         Dim i As Integer
         Dim spf As New ScatterPlotForm
+        Dim werte(,) As String
+        Dim zeiger(,) As Integer
         With Net1
             If Lernset Then
                 spf.PointsCount = .LernSetCounts(q)
-                For i = 1 To spf.PointsCount
-                    spf.XValues(i) = ErgebnisWert(q, .LernSetResults(i, 2 * q - 1))
-                    spf.YValues(i) = ErgebnisWert(q, .LernSetResults(i, 2 * q))
-                    spf.DataSetIndex(i) = .LernSetPointer(i, q)
-                Next
+                werte = .LernSetResults : zeiger = .LernSetPointer
                 spf.RCoeff = .LernSetCorrelation(q)
                 spf.A0Coeff = .LernSetACoefficient(q)
                 spf.A1Coeff = .LernSetBCoefficient(q)
                 spf.Text = All_Labels(2203, language) & ": " & .OutputNames(q)
             Else
                 spf.PointsCount = .TestSetCounts(q)
-                For i = 1 To spf.PointsCount
-                    spf.XValues(i) = ErgebnisWert(q, .TestSetResults(i, 2 * q - 1))
-                    spf.YValues(i) = ErgebnisWert(q, .TestSetResults(i, 2 * q))
-                    spf.DataSetIndex(i) = .TestSetPointer(i, q)
-                Next
+                werte = .TestSetResults : zeiger = .TestSetPointer
                 spf.RCoeff = .TestSetCorrelation(q)
                 spf.A0Coeff = .TestSetACoefficient(q)
                 spf.A1Coeff = .TestSetBCoefficient(q)
                 spf.Text = All_Labels(2206, language) & ": " & .OutputNames(q)
             End If
+            For i = 1 To spf.PointsCount
+                spf.XValues(i) = ErgebnisWert(q, werte(i, 2 * q - 1))
+                spf.YValues(i) = ErgebnisWert(q, werte(i, 2 * q))
+                spf.DataSetIndex(i) = zeiger(i, q)
+            Next
             spf.Parametername = .OutputNames(q)
             ' Class outputs have no regression line.
             spf.SquarePlot = (.OutputClassCount(q) = 0)
