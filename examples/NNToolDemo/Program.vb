@@ -99,9 +99,12 @@ Module Program
         Dim i As Integer
         Dim ok As Boolean = net.CalcLernTestSetF()
         Console.WriteLine("CalcLernTestSetF: " & ok)
-        For i = 1 To net.OutputCount
-            Console.WriteLine(String.Format("  {0}: hidden {1}, iterations {2}, correlation {3}, rel. error {4}", net.OutputNames(i),
+        For i = 1 To net.OutputNodeCount
+            Console.WriteLine(String.Format("  node {0}: hidden {1}, iterations {2}, correlation {3}, rel. error {4}", net.OutputNodeNames(i),
                 net.OutputNodeInnerNodes(i), net.OutputNodeIterations(i), net.OutputNodeCorrelation(i), net.OutputNodeRelError(i)))
+        Next
+        For i = 1 To net.OutputCount
+            Console.WriteLine(String.Format("  {0}:", net.OutputNames(i)))
             Console.WriteLine(String.Format("     learn set: {0} records, R {1:0.0000}, rel. error {2:0.00} %, abs. error {3:0.0000}, A {4:0.0000}, B {5:0.0000}",
                 net.LernSetCounts(i), net.LernSetCorrelation(i), net.LernSetRelativeError(i), net.LernSetAbsoluteError(i), net.LernSetACoefficient(i), net.LernSetBCoefficient(i)))
             Console.WriteLine(String.Format("     test set:  {0} records, R {1:0.0000}, rel. error {2:0.00} %, abs. error {3:0.0000}, A {4:0.0000}, B {5:0.0000}",
