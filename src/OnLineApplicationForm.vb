@@ -308,7 +308,7 @@ Friend Class OnLineApplicationForm
         Set(ByVal Value As String)
             With MNA
                 .TransferRecord = Value
-                Call SimulationAusgabe()
+                If .NNCSerrcounter <> -100000 Then Call SimulationAusgabe()
             End With
         End Set
     End Property

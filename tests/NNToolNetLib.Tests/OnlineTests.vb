@@ -84,6 +84,28 @@ Public Class OnlineTests
     End Sub
 
     <Fact>
+    Public Sub TransferRecord_IncompleteFirstRecord_OnlyShowsMessage()
+        Dim cs As New NNControlServer
+        Assert.True(cs.NNCSLoad(Anwendung()))
+        ' The message box is modal: a timer inside its message loop notes and closes it.
+        Dim meldungen As Integer = 0
+        Dim uhr As New Timer With {.Interval = 50}
+        AddHandler uhr.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                    meldungen += 1
+                    f.Close()
+                Next
+            End Sub
+        uhr.Start()
+        cs.TransferRecord = "2;0.5"
+        uhr.Stop()
+        Assert.Equal(1, meldungen)
+        cs.TransferRecord = "3;0.55;0.3;B;2.4788;2"
+        Assert.InRange(cs.ManipulatedVariable(1), 0.01, 1)
+    End Sub
+
+    <Fact>
     Public Sub Display_ShowsWindowAndSimulatesTheInputFile()
         Dim mna As String = Anwendung()
         Dim cs As New NNControlServer
