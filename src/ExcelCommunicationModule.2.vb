@@ -692,10 +692,10 @@ Partial Module ExcelCommunicationModule
 
 
             Try
-                ' The name ends in .xlsx only when the version string is exactly "12.0"; every
-                ' other version keeps .xls.
+                ' Excel 12.0 (2007) and later save .xlsx by default, so the name ends in .xlsx
+                ' from version 12 on; older versions keep .xls.
                 CSVDateiname = Net1.path & "\" & Net1.applicationname & "_protokoll.xls"
-                If oXL.version = "12.0" Then
+                If Val(oXL.version) >= 12 Then
                     CSVDateiname = Net1.path & "\" & Net1.applicationname & "_protokoll.xlsx"
                 End If
                 ' Any save error is swallowed. The workbook then stays open unsaved and ErrMess

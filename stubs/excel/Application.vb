@@ -13,7 +13,7 @@ Public Class Application
         _workbooks = New Workbooks(Me)
     End Sub
 
-    ''' <summary>The Excel version string; the library saves .xlsx only for "12.0".</summary>
+    ''' <summary>The Excel version string; the library saves .xlsx from "12.0" on.</summary>
     Public ReadOnly Property Version As String
         Get
             Return "16.0"

@@ -8,7 +8,8 @@ Public Class DocuTests
     Public Sub Autodocu_SavesTheNetsOwnFigures()
         Dim net As NNToolNet = Trainiert("demo.pat", 0, 4, 3)
         Assert.True(net.Autodocu(), net.NNErrorMessage)
-        Dim zeilen() As String = File.ReadAllLines(Path.Combine(net.path, net.applicationname & "_protokoll.xls"))
+        ' The stand-in is Excel 16.0, which saves the workbook format that goes with .xlsx.
+        Dim zeilen() As String = File.ReadAllLines(Path.Combine(net.path, net.applicationname & "_protokoll.xlsx"))
         Assert.Contains("Application" & vbTab & "demo", zeilen)
         Assert.Contains(zeilen, Function(z) z.StartsWith(" 1" & vbTab & "x1" & vbTab & net.NNMin(1).ToString("F4") & vbTab & net.NNMax(1).ToString("F4")))
         Assert.Contains("Max. hidden nodes" & vbTab & "4", zeilen)
