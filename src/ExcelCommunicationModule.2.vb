@@ -698,11 +698,10 @@ Partial Module ExcelCommunicationModule
                 If Val(oXL.version) >= 12 Then
                     CSVDateiname = Net1.path & "\" & Net1.applicationname & "_protokoll.xlsx"
                 End If
-                ' Any save error is swallowed. The workbook then stays open unsaved and ErrMess
-                ' stays empty.
+                ' A save error leaves the workbook open unsaved and its message in ErrMess.
                 oWB.application.activeworkbook.saveas(CSVDateiname)
             Catch ex As Exception
-
+                ErrMess = ex.Message
             End Try
             ' Clearing the references does not close Excel. The workbook stays visible, because
             ' Quit is never called.
