@@ -31,8 +31,8 @@ Partial Module ExcelCommunicationModule
 
             'AutoDokumentation
             oXL = CreateObject("excel.application")
-            ' oXL is read only for its version when the file extension is chosen. All sheets are
-            ' built through oWB.application.
+            ' oXL is read only for its version when the file extension is chosen, and quit at the
+            ' end. All sheets are built through oWB.application.
             oWB = CreateObject("excel.sheet")
             oWB.application.Visible = True
             ' The added workbook becomes the active one, so the Sheets.Add calls below and the
@@ -281,6 +281,7 @@ Partial Module ExcelCommunicationModule
                 ' ErrMess stays empty here, so only exceptions reach the caller through ErrMess.
                 ' The same applies to CalcInfluencesF below.
                 MsgBox(Net1.NNErrorMessage)
+                oXL.Quit()
                 Exit Sub
             End If
 
@@ -660,6 +661,7 @@ Partial Module ExcelCommunicationModule
             '**********************************************
             If errch = False Then
                 MsgBox(Net1.NNErrorMessage)
+                oXL.Quit()
                 Exit Sub
             End If
             oWB.application.Sheets.Add()
@@ -703,8 +705,9 @@ Partial Module ExcelCommunicationModule
             Catch ex As Exception
                 ErrMess = ex.Message
             End Try
-            ' Clearing the references does not close Excel. The workbook stays visible, because
-            ' Quit is never called.
+            ' Only oXL is quit. The documentation workbook stays open and visible in its own
+            ' Excel.
+            oXL.Quit()
             oWB = Nothing
             oXL = Nothing
 
@@ -712,6 +715,7 @@ Partial Module ExcelCommunicationModule
             ' Any exception from a step lands here. The partly built workbook stays open and
             ' unsaved.
             ErrMess = ex.Message
+            If oXL IsNot Nothing Then oXL.Quit()
             oWB = Nothing
             oXL = Nothing
         End Try

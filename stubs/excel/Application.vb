@@ -62,6 +62,11 @@ Public Class Application
         End Get
     End Property
 
+    ''' <summary>Ends the application; its open workbooks are dropped unsaved.</summary>
+    Public Sub Quit()
+        _workbooks.Active = Nothing
+    End Sub
+
     Private Function RequireActiveWorkbook() As Workbook
         If _workbooks.Active Is Nothing Then
             Throw New COMException("No workbook is open.")
