@@ -535,6 +535,7 @@ Partial Module ExcelCommunicationModule
                 oWB.application.activesheet.cells(NNRowIndex, 1).Activate()
 
                 oWB.application.activesheet.Paste()
+                ImageBmp.Dispose()
             Next q
 
             With oWB.application.activesheet.PageSetup
@@ -558,6 +559,7 @@ Partial Module ExcelCommunicationModule
                 NNRowIndex = (q - 1) * 20 + 1
                 oWB.application.activesheet.cells(NNRowIndex, 1).Activate()
                 oWB.application.activesheet.Paste()
+                ImageBmp.Dispose()
             Next q
             With oWB.application.activesheet.PageSetup
                 .Zoom = False
@@ -624,6 +626,7 @@ Partial Module ExcelCommunicationModule
                     oWB.application.activesheet.cells(NNRowIndex, 1).Activate()
 
                     oWB.application.activesheet.Paste()
+                    ImageBmp.Dispose()
                 Next q
                 With oWB.application.activesheet.PageSetup
                     .Zoom = False
@@ -643,6 +646,7 @@ Partial Module ExcelCommunicationModule
                     NNRowIndex = (q - 1) * 20 + 1
                     oWB.application.activesheet.cells(NNRowIndex, 1).Activate()
                     oWB.application.activesheet.Paste()
+                    ImageBmp.Dispose()
                 Next q
 
                 With oWB.application.activesheet.PageSetup
@@ -679,6 +683,7 @@ Partial Module ExcelCommunicationModule
                 NNRowIndex = (q - 1) * 19 + 1
                 oWB.application.activesheet.cells(NNRowIndex, 1).Activate()
                 oWB.application.activesheet.Paste()
+                ImageBmp.Dispose()
             Next q
 
 
