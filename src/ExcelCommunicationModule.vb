@@ -1,7 +1,7 @@
 Partial Module ExcelCommunicationModule
 
     Public Sub TestSetToExcel()
-        ' Any error jumps to the empty handler, so the sub ends silently and nothing is exported.
+        ' Any error jumps to the handler, which shows its message.
         On Error GoTo errhandling
         Dim data_array(,) As Object
         Dim lp1, lp2, anz_zeilen, anz_spalten As Integer
@@ -33,6 +33,7 @@ Partial Module ExcelCommunicationModule
         Call ObjectArrayToExcel(data_array, anz_zeilen, anz_spalten, All_Labels(503, language))
         Exit Sub
 errhandling:
+        MsgBox(Err.Description)
     End Sub
     Public Sub LernSetToExcel()
         On Error GoTo errhandling
@@ -61,6 +62,7 @@ errhandling:
         Call ObjectArrayToExcel(data_array, anz_zeilen, anz_spalten, All_Labels(504, language))
         Exit Sub
 errhandling:
+        MsgBox(Err.Description)
     End Sub
 
     ''' <summary>
