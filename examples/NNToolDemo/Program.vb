@@ -31,7 +31,7 @@ Module Program
                 If net Is Nothing Then Return 1
                 Dim ok As Boolean = net.Autodocu()
                 Console.WriteLine("Autodocu: " & ok & " " & net.NNErrorMessage)
-                Console.WriteLine("documentation: " & IO.Path.Combine(net.path, net.applicationname & "_protokoll.xls"))
+                Console.WriteLine("documentation: " & IO.Path.Combine(net.path, net.applicationname & "_protokoll.xlsx"))
                 Return If(ok, 0, 1)
             Case "influence"
                 Return Einfluesse(args)
