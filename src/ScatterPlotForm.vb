@@ -669,13 +669,14 @@ Friend Class ScatterPlotForm
             YM = e.Y
             ' A right button release stores the second corner. ZoomOption takes effect on the next
             ' paint, and clearing MouseMoveOption lets that paint recompute the range from both
-            ' corners.
+            ' corners. A box without width or height would give a zero range, so it turns the zoom
+            ' off instead.
             X1Zoom = XReTrafo(XM)
             Y1Zoom = YReTrafo(YM)
             X1ZoomMove = X1Zoom
             Y1ZoomMove = Y1Zoom
             MouseButton = 3
-            ZoomOption = True
+            ZoomOption = X1Zoom <> X0Zoom And Y1Zoom <> Y0Zoom
             TextBox2.Text = CStr(X1Zoom) & "   " & CStr(Y1Zoom)
             MouseMoveOption = False
         End If
@@ -793,6 +794,19 @@ Friend Class ScatterPlotForm
                 If YP(j1) < YU Then YU = YP(j1)
                 If YP(j1) > YO Then YO = YP(j1)
             Next j1
+
+            ' Widened as in Paint, so that XTrafo and YTrafo do not divide by zero.
+            If XU = XO Then
+                If XU = 0 Then XO = 1
+                If XU > 0 Then XO = 1.2 * XU
+                If XU < 0 Then XO = 0.8 * XU
+            End If
+
+            If YU = YO Then
+                If YU = 0 Then YO = 1
+                If YU > 0 Then YO = 1.2 * YU
+                If YU < 0 Then YO = 0.8 * YU
+            End If
 
             If ZoomOption = True Then
 

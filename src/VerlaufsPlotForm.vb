@@ -140,7 +140,7 @@ Friend Class VerlaufsPlotForm
 
     Private Sub PictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
         ' Any runtime error skips the rest of the drawing but still runs the flag resets at L0,
-        ' e.g. when fewer than two points are visible or the Y range is zero.
+        ' e.g. when fewer than two points are visible.
         On Error GoTo L0
         Gr = e.Graphics
         Dim lpen As New Pen(Color.FromArgb(Linienfarbe(1)), 1.3)
@@ -199,7 +199,7 @@ Friend Class VerlaufsPlotForm
         TextBox2.Text = bis
 
         'Datenlinien einzeichnen:
-        For i = 1 To 2
+        For i = 1 To iLinesCount
             For j = von To bis
                 IntPunkte(j - von).X = XTrafo(j)
                 IntPunkte(j - von).Y = YTrafo(YP(i, j))
@@ -331,8 +331,10 @@ Friend Class VerlaufsPlotForm
 
             s = All_Labels(1078, language) & Sformat(YP(1, DataSetNextIndex), 3)
             Gr.DrawString(s, fnt, Brushes.Black, XTrafo(MouseX), YTrafo(MouseY))
-            s = All_Labels(1077, language) & Sformat(YP(2, DataSetNextIndex), 3)
-            Gr.DrawString(s, fnt, Brushes.Black, XTrafo(MouseX), YTrafo(MouseY) + 20)
+            If iLinesCount > 1 Then
+                s = All_Labels(1077, language) & Sformat(YP(2, DataSetNextIndex), 3)
+                Gr.DrawString(s, fnt, Brushes.Black, XTrafo(MouseX), YTrafo(MouseY) + 20)
+            End If
             ' Shows the record number stored for this point, not the plot index.
             s = All_Labels(1076, language) & DataSetPointer(DataSetNextIndex)
             Gr.DrawString(s, fnt, Brushes.Black, XTrafo(MouseX), YTrafo(MouseY) + 40)
@@ -403,14 +405,20 @@ L0:
 
     ''' <summary>
     ''' Example: xu = 3, xo = 47 gives z = 44 and divisor 10, so the range becomes 0..50 with 5
-    ''' ticks. A span of 15 gives divisor 5, and a span of 12 gives divisor 2. A zero span makes
-    ''' Log10 return negative infinity, which cannot be stored in pot.
+    ''' ticks. A span of 15 gives divisor 5, and a span of 12 gives divisor 2. A zero span, whose
+    ''' Log10 could not be stored in pot, is first widened upward as the scatter plot does: 5 gives
+    ''' 5 to 6, -5 gives -5 to -4 and 0 gives 0 to 1.
     ''' </summary>
     Sub optimum_plotrange(ByVal xu As Single, ByVal xo As Single, ByRef xuopt As Single, ByRef xoopt As Single, ByRef optticks As Integer)
         Dim pot As Integer
         Dim dbpot As Double
         Dim z As Single
         Dim divisor As Double
+        If xo = xu Then
+            If xu = 0 Then xo = 1
+            If xu > 0 Then xo = 1.2 * xu
+            If xu < 0 Then xo = 0.8 * xu
+        End If
         z = xo - xu
         pot = Math.Floor(Math.Log10(z))
         dbpot = 10 ^ pot
@@ -559,7 +567,7 @@ L0:
         TextBox2.Text = bis
 
         'Datenlinien einzeichnen:
-        For i = 1 To 2
+        For i = 1 To iLinesCount
             For j = von To bis
                 IntPunkte(j - von).X = XTrafo(j)
                 IntPunkte(j - von).Y = YTrafo(YP(i, j))
@@ -685,7 +693,7 @@ L0:
         ' Converts the thumb position back to an index. For example, with 200 points, Value 250
         ' gives 250*200/1000 + 1 = 51.
         X0Zoom = HScrollBar1.Value * iPointsCount / 1000 + 1
-        X1Zoom = HScrollBar1.LargeChange * iPointsCount / 1000 + von - 1
+        X1Zoom = HScrollBar1.LargeChange * iPointsCount / 1000 + X0Zoom - 1
         ' Tells the next paint to keep LargeChange, and is cleared again at the end of that paint.
         HScrollBarMoveOption = True
         PictureBox1.Refresh()
