@@ -496,6 +496,7 @@ Friend Class ScatterPlotForm
         End If
 
         MouseButton = 0
+        Pn.Dispose() : PnAxis.Dispose() : PIn.Dispose()
 
         countest = countest + 1
 
@@ -644,7 +645,7 @@ Friend Class ScatterPlotForm
     '*                                                                        *
     '**************************************************************************
     Private Sub picturebox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp
-        Dim XPos, XM, YPos, YM As Single
+        Dim XM, YM As Single
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             XM = e.X
@@ -654,8 +655,8 @@ Friend Class ScatterPlotForm
             MouseY = YReTrafo(YM)
             MouseButton = 1
             InfoOption = True
-            TextBox1.Text = CStr(XPos)
-            TextBox2.Text = CStr(YPos)
+            TextBox1.Text = CStr(MouseX)
+            TextBox2.Text = CStr(MouseY)
             MouseLeftClickCount = MouseLeftClickCount + 1
         End If
 
@@ -722,7 +723,7 @@ Friend Class ScatterPlotForm
             X1ZoomMove = XReTrafo(XM)
             Y1ZoomMove = YReTrafo(YM)
             MouseMoveOption = True
-            TextBox2.Text = CStr(X1Zoom) & "   " & CStr(Y1Zoom)
+            TextBox2.Text = CStr(X1ZoomMove) & "   " & CStr(Y1ZoomMove)
         End If
 
         PictureBox1.Refresh()
@@ -759,6 +760,7 @@ Friend Class ScatterPlotForm
         ' The copied image has a fixed size of 600 x 400, independent of the window.
         BildbreiteNeu = 600
         BildHoeheNeu = 400
+        If Bm IsNot Nothing Then Bm.Dispose()
         Bm = New Bitmap(BildbreiteNeu, BildHoeheNeu)
         ' Xhelp, yhelp and the range fields are shared with Paint. After this call they hold the
         ' bitmap layout, and mouse conversions use it until the next paint recomputes them.
@@ -942,6 +944,7 @@ Friend Class ScatterPlotForm
         XM = XTrafo(XU)
         YM = 5
         Gr2.DrawString(DiagramTitle, Titlefnt, Brushes.Black, XM - 20, YM)
+        Gr2.Dispose() : Pn.Dispose() : PnAxis.Dispose() : PIn.Dispose()
 
         GenerateBitmap = Bm
     End Function

@@ -316,6 +316,7 @@ Friend Class VerlaufsPlotForm
             Gr.DrawLines(lpen, Posit)
             Dim sb As New SolidBrush(lpen.Color)
             Gr.DrawString(iLineNames(i), fnt, sb, Xn + 20, Yn - 10)
+            sb.Dispose()
         Next i
 
 
@@ -362,6 +363,7 @@ Friend Class VerlaufsPlotForm
 L0:
 
         ' Reset after every paint, including one aborted by an error.
+        lpen.Dispose() : forder_pen.Dispose() : dash_pen.Dispose()
         MouseButton = 0
         HScrollBarMoveOption = False
         countest += 1
@@ -516,6 +518,7 @@ L0:
 
         Dim Xout As Integer = 600
         Dim Yout As Integer = 300
+        If Bm IsNot Nothing Then Bm.Dispose()
         Bm = New Bitmap(Xout, Yout)
         Dim Gr2 As Graphics = Graphics.FromImage(Bm)
 
@@ -674,8 +677,9 @@ L0:
             Gr2.DrawLines(lpen, Posit)
             Dim sb As New SolidBrush(lpen.Color)
             Gr2.DrawString(iLineNames(i), fnt, sb, Xn + 20, Yn - 10)
+            sb.Dispose()
         Next i
-
+        Gr2.Dispose() : lpen.Dispose() : forder_pen.Dispose() : dash_pen.Dispose()
 
         GenerateBitmap = Bm
 
