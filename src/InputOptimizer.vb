@@ -45,6 +45,8 @@ Friend Class InputOptimizer
         ' and retraining change them.
         Net1.EinflussAnalyseSetpoint = False
         Dim k As Boolean = Net1.CalcInfluencesF()
+        ' Without fresh influences there is no ranking, so nothing is switched off.
+        If k = False Then Exit Sub
         CalcInfluence()
         Dim Ai As Integer
         Dim Ao As Integer
@@ -143,9 +145,20 @@ Friend Class InputOptimizer
                 Next
                 NNToolNet.Sorter(SortField, .InputCount, 0, 0, SortPointer)
 
-                ' There is no cap or Ai offset here, so SwitchOffCount must not exceed InputCount,
-                ' or the index drops below 1.
-                For j = 1 To SwitchOffCount
+                ' Inputs already off for every output have no influence left and rank lowest, so
+                ' Ai of them are added to the limit, as per output above. The cap keeps the index
+                ' at 1 or above.
+                Ai = 0
+                For j = 1 To .InputCount
+                    Ao = 0
+                    For i = 1 To .OutputCount
+                        If .NNIOZuordnung(i, j) > 0 Then Ao += 1
+                    Next
+                    If Ao = 0 Then Ai += 1
+                Next
+                SwitchOffLimit = SwitchOffCount + Ai
+                If SwitchOffLimit > .InputCount Then SwitchOffLimit = .InputCount
+                For j = 1 To SwitchOffLimit
                     kk = SortPointer(.InputCount + 1 - j)
                     For i = 1 To .OutputCount
                         If InpOptForm.IOFix(i, kk) = 0 Then

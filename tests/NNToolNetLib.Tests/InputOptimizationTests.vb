@@ -81,4 +81,25 @@ Public Class InputOptimizationTests
         Assert.Null(Fenster())
     End Sub
 
+    ''' <summary>
+    ''' A second total switch-off takes the next weakest input, not the one already off.
+    ''' </summary>
+    <Fact>
+    Public Sub TotalSwitchOff_SecondRunTakesNextInput()
+        Dim net As NNToolNet = Trainiert("rauschen.pat", 0, 4)
+        Try
+            Assert.True(net.InputOptimization(), net.NNErrorMessage)
+            Dim f As Form = Fenster()
+            CType(Element(f, "CheckBoxTotal"), CheckBox).Checked = True
+            Dim knopf As Button = CType(Element(f, "ButtonAbschalten"), Button)
+            knopf.PerformClick()
+            Assert.Equal(0, net.NNIOZuordnung(1, 2))
+            knopf.PerformClick()
+            Assert.Equal(0, net.NNIOZuordnung(1, 2))
+            Assert.Equal(1, net.NNIOZuordnung(1, 1) + net.NNIOZuordnung(1, 3))
+        Finally
+            Schliessen()
+        End Try
+    End Sub
+
 End Class
