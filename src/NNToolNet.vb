@@ -315,7 +315,8 @@ Partial Public Class NNToolNet
         Dim pf As String
         appfile = ""
         Try
-            npos = 1
+            ' The search starts at the first backslash, so a name without one keeps ppos 0.
+            npos = InStr(filen.Replace("/", "\"), "\")
             ppos = 0
             While npos > 0
                 ppos = npos
@@ -458,6 +459,7 @@ Partial Public Class NNToolNet
 
 L1:
         errmes = All_Labels(3802, language)
+        FileClose(10)
 
     End Sub
 
@@ -823,6 +825,9 @@ L1:
 
             zzl = zzl + 1
             linestring = LineInput(10) ' Read line into variable.
+            ' A row with fewer fields than the widest row gets empty fields at its end, so its last
+            ' field is read into its own column and a row without a separator still has one.
+            linestring = linestring & New String(";"c, Math.Max(0, spaltenzahl - 1 - (Len(linestring) - Len(linestring.Replace(";", "")))))
             laenge = Len(linestring)
 
             pos2 = InStr(1, linestring, ";") ' Trennzeichen suchen.

@@ -53,4 +53,27 @@ Public Class DataTests
         Assert.Equal("I", net.NNIO(4))
     End Sub
 
+    <Fact>
+    Public Sub OpenPatfile_BlankLineFails_NextFileStillOpens()
+        Dim datei As String = Kopie("demo.pat")
+        File.WriteAllLines(datei, File.ReadAllLines(datei).Concat({""}))
+        Dim net As New NNToolNet
+        Assert.False(net.NNOpenPatfileF(datei))
+        Assert.Equal(Label(3802), net.NNErrorMessage)
+        Assert.True(net.NNOpenPatfileF(Kopie("demo.pat")))
+    End Sub
+
+    <Fact>
+    Public Sub OpenPatfile_ShortRowKeepsItsLastField()
+        ' Record 1 lacks y: its class value is still read into typ.
+        Dim datei As String = Kopie("demo.pat")
+        Dim zeilen() As String = File.ReadAllLines(datei)
+        zeilen(1) = "0.655;0.305;A"
+        File.WriteAllLines(datei, zeilen)
+        Dim net As New NNToolNet
+        Assert.True(net.NNOpenPatfileF(datei))
+        Assert.Equal(60, net.NNAnzahl(3))
+        Assert.Equal(59, net.NNAnzahl(4))
+    End Sub
+
 End Class
