@@ -881,8 +881,9 @@ Error1:
           lerntestmatrix(i, j) = 1
           verfuegbar(j) = verfuegbar(j) + 1
           If schrittzus = 0 Then
-            ' Guards the Mod against a zero share.
-            If Testsetanteil = 0 Then Testsetanteil = 5
+            ' A share below 2 is replaced by 5 here already, as Lernen does later, so a share of
+            ' 1 does not send every record to the test set.
+            If Testsetanteil < 2 Then Testsetanteil = 5
             ' Mode 0 sends every share-th usable record to the test set. With share 5 these are
             ' records 5, 10, 15 and so on, which is 20%.
             e = verfuegbar(j) Mod Testsetanteil
@@ -895,7 +896,7 @@ Error1:
     ' gives p = 4, so 19 training and the last 4 test. In any other mode all usable records stay
     ' training.
     If schrittzus = 1 Then
-      If Testsetanteil = 0 Then Testsetanteil = 5
+      If Testsetanteil < 2 Then Testsetanteil = 5
       For j = 1 To outanz
         p = verfuegbar(j) \ Testsetanteil
         lernanz = verfuegbar(j) - p

@@ -61,11 +61,12 @@ Partial Public Class NNToolNet
         ReDim TestSetCount(outanz), LernSetCount(outanz)
         ReDim LernSetCount_gew(outanz), TestSetCount_gew(outanz)
         ' Rows go up to datages because each output can place at most every record once per pass.
-        ' Index 0 is never used.
-        ReDim LernSetResults(datages, 2 * outanz), TestSetResults(datages, 2 * outanz)
+        ' The test set takes two passes in cross-validation, so it gets twice the rows. Index 0 is
+        ' never used.
+        ReDim LernSetResults(datages, 2 * outanz), TestSetResults(2 * datages, 2 * outanz)
         ReDim LernSetKorr(outanz), TestSetKorr(outanz), TestSetRelErr(outanz), LernSetRelErr(outanz)
         ReDim relerrtest(outanz)
-        ReDim LernSetPointer(datages, outanz), TestSetPointer(datages, outanz), datasetpointer(datages, outanz)
+        ReDim LernSetPointer(datages, outanz), TestSetPointer(2 * datages, outanz), datasetpointer(datages, outanz)
         ReDim LernSetAKoeff(outanz), LernSetBKoeff(outanz), TestSetAKoeff(outanz), TestSetBKoeff(outanz)
         ReDim akoef(outanz), bkoef(outanz)
         'Anfangsbedingungen setzen
@@ -92,6 +93,9 @@ Partial Public Class NNToolNet
             Next
             'Input an Netz anlegen:
             setinput(xin, inpvekt)
+            ' A text in a numeric input leaves inpvekt partly filled: setinput clears CorrectExe
+            ' and sets errmes.
+            If Not CorrectExe Then Return False
             
             'inpvekt skalieren
             xscale(inpvekt, xs)
@@ -152,82 +156,88 @@ Partial Public Class NNToolNet
         If schrittzus = 3 And crossval_testset = 1 Then
             filename = path & "\" & applicationname & ".cvt"
             FileOpen(10, filename, OpenMode.Input)
-            ' Columns are numbered across all outputs by CrossvalTestSetCount. The regression
-            ' outputs plus the class counts of the class outputs must not exceed l.
-            ReDim crossval_test_output(datages, l)
-            CrossvalTestSetCount = 0
-            For outnr = 1 To outanz
-                i = outzuord(outnr)
-                If clnum(i) = 0 Then
-                    CrossvalTestSetCount = CrossvalTestSetCount + 1
-                    For CurrentPattern = 1 To datages
-                        setMode = lerntestmatrix(CurrentPattern, outnr)
-                        If setMode > 0 Then
-                            ' Cross-validation results are appended after the test records from
-                            ' the first pass. Records marked 1 as well as 2 are taken here, since
-                            ' the test is setMode > 0.
-                            TestSetCount(outnr) = TestSetCount(outnr) + 1
-                            ' Val turns unreadable text into 0 instead of raising an error. CDbl
-                            ' further down raises on the same input.
-                            line = CStr(Val(LineInput(10)))
-                            TestSetResults(TestSetCount(outnr), 2 * outnr - 1) = a(CurrentPattern, i)
-                            TestSetResults(TestSetCount(outnr), 2 * outnr) = line
-                            TestSetPointer(TestSetCount(outnr), outnr) = CurrentPattern
-                        End If
-                    Next
-                Else
-                    For classnr = 1 To clnum(i)
+            ' A short or unreadable file raises; channel 10 is closed before the error goes on.
+            Try
+                ' Columns are numbered across all outputs by CrossvalTestSetCount. The regression
+                ' outputs plus the class counts of the class outputs must not exceed l.
+                ReDim crossval_test_output(datages, l)
+                CrossvalTestSetCount = 0
+                For outnr = 1 To outanz
+                    i = outzuord(outnr)
+                    If clnum(i) = 0 Then
                         CrossvalTestSetCount = CrossvalTestSetCount + 1
                         For CurrentPattern = 1 To datages
                             setMode = lerntestmatrix(CurrentPattern, outnr)
                             If setMode > 0 Then
-                                line = LineInput(10)
-                                crossval_test_output(CurrentPattern, CrossvalTestSetCount) = CDbl(line)
+                                ' Cross-validation results are appended after the test records from
+                                ' the first pass. Records marked 1 as well as 2 are taken here, since
+                                ' the test is setMode > 0.
+                                TestSetCount(outnr) = TestSetCount(outnr) + 1
+                                ' Val turns unreadable text into 0 instead of raising an error. CDbl
+                                ' further down raises on the same input.
+                                line = CStr(Val(LineInput(10)))
+                                TestSetResults(TestSetCount(outnr), 2 * outnr - 1) = a(CurrentPattern, i)
+                                TestSetResults(TestSetCount(outnr), 2 * outnr) = line
+                                TestSetPointer(TestSetCount(outnr), outnr) = CurrentPattern
                             End If
                         Next
-                    Next classnr
-                    For CurrentPattern = 1 To datages
-                        setMode = lerntestmatrix(CurrentPattern, outnr)
-                        If setMode > 0 Then
-                            ' This is the first column of this output's class block. For example,
-                            ' if the counter stands at 5 and clnum is 3, the block is columns 3, 4
-                            ' and 5.
-                            tempIndex = CrossvalTestSetCount - clnum(i) + 1
-                            maxGes = crossval_test_output(CurrentPattern, tempIndex)
-                            Temp_Class = clnames(clindex(i) + 1)
-                            TestSetCount(outnr) = TestSetCount(outnr) + 1
-                            For classnr = 2 To clnum(i)
-                                tempIndex = tempIndex + 1
-                                maxVal = crossval_test_output(CurrentPattern, tempIndex)
-                                ' Strict comparison, so on a tie the lower-numbered class is kept.
-                                If maxVal > maxGes Then
-                                    Temp_Class = clnames(clindex(i) + classnr)
-                                    maxGes = maxVal
+                    Else
+                        For classnr = 1 To clnum(i)
+                            CrossvalTestSetCount = CrossvalTestSetCount + 1
+                            For CurrentPattern = 1 To datages
+                                setMode = lerntestmatrix(CurrentPattern, outnr)
+                                If setMode > 0 Then
+                                    line = LineInput(10)
+                                    crossval_test_output(CurrentPattern, CrossvalTestSetCount) = CDbl(line)
                                 End If
-                            Next classnr
+                            Next
+                        Next classnr
+                        For CurrentPattern = 1 To datages
+                            setMode = lerntestmatrix(CurrentPattern, outnr)
+                            If setMode > 0 Then
+                                ' This is the first column of this output's class block. For example,
+                                ' if the counter stands at 5 and clnum is 3, the block is columns 3, 4
+                                ' and 5.
+                                tempIndex = CrossvalTestSetCount - clnum(i) + 1
+                                maxGes = crossval_test_output(CurrentPattern, tempIndex)
+                                Temp_Class = clnames(clindex(i) + 1)
+                                TestSetCount(outnr) = TestSetCount(outnr) + 1
+                                For classnr = 2 To clnum(i)
+                                    tempIndex = tempIndex + 1
+                                    maxVal = crossval_test_output(CurrentPattern, tempIndex)
+                                    ' Strict comparison, so on a tie the lower-numbered class is kept.
+                                    If maxVal > maxGes Then
+                                        Temp_Class = clnames(clindex(i) + classnr)
+                                        maxGes = maxVal
+                                    End If
+                                Next classnr
                             
-                            TestSetResults(TestSetCount(outnr), 2 * outnr - 1) = a(CurrentPattern, i)
-                            TestSetResults(TestSetCount(outnr), 2 * outnr) = Temp_Class
+                                TestSetResults(TestSetCount(outnr), 2 * outnr - 1) = a(CurrentPattern, i)
+                                TestSetResults(TestSetCount(outnr), 2 * outnr) = Temp_Class
                             
-                            If Temp_Class = a(CurrentPattern, i) Then
-                                TestSetKorr(outnr) = TestSetKorr(outnr) + 1
+                                If Temp_Class = a(CurrentPattern, i) Then
+                                    TestSetKorr(outnr) = TestSetKorr(outnr) + 1
+                                End If
+                                TestSetPointer(TestSetCount(outnr), outnr) = CurrentPattern
                             End If
-                            TestSetPointer(TestSetCount(outnr), outnr) = CurrentPattern
-                        End If
-                    Next
-                End If
-            Next outnr
-            FileClose(10)
+                        Next
+                    End If
+                Next outnr
+                FileClose(10)
+            Catch
+                FileClose(10)
+                Throw
+            End Try
         End If
         
         
         ' Each record counts as often as its weight. For example, weights 1 and 3 give datages_gew
-        ' 4, and the buffers below are sized to that.
+        ' 4, and the buffers below are sized to that, the test buffers twice for the two passes.
         datages_gew = 0
         For CurrentPattern = 1 To datages
             datages_gew = datages_gew + Datensatzgewichte(CurrentPattern)
         Next
-        ReDim outputLern(datages_gew), outputTest(datages_gew), korrLern2(datages_gew), korrTest2(datages_gew)
+        ReDim outputLern(datages_gew), outputTest(2 * datages_gew), korrLern2(datages_gew), korrTest2(2 * datages_gew)
         For outnr = 1 To outanz
             i = outzuord(outnr)
             LernSetRelErr(outnr) = 0
@@ -370,6 +380,7 @@ Partial Public Class NNToolNet
         
             'Input setzen
             setinput(xin, inpvekt)
+            If Not CorrectExe Then Return False
         
             'Input skalieren
             xscale(inpvekt, xs)
@@ -409,6 +420,7 @@ Partial Public Class NNToolNet
                 End If 'l>0
             Next 'Outputschleife
         Next CurrentPattern 'Zeilen
+        CorrectExe = True
         Return CorrectExe
     End Function
     
@@ -437,9 +449,9 @@ Partial Public Class NNToolNet
         weights = 1
         lt = "L"
         
+        ' Prognose_auto_S sets CorrectExe True only when it runs through, so a failure there stays
+        ' False.
         Prognose_auto_S()
-        ' CorrectExe is only set to True here, after Prognose_auto_S returns.
-        CorrectExe = True
     End Sub
     '************************************************************************
     '* NNLoadF (public)
@@ -552,6 +564,9 @@ Partial Public Class NNToolNet
             If n > 0 Then ReDim net(n)
             
         Catch
+            ' A failure after the weights leaves tables or buffers unset, so the net is not loaded.
+            NetzGeladen = False
+            errmes = All_Labels(3802, language)
         End Try
         
     End Sub
@@ -651,6 +666,7 @@ Partial Public Class NNToolNet
 Label:
         errmes = All_Labels(3808, language)
         ladefehlerwgt = 1
+        FileClose(7)
     End Sub
     
     '************************************************************************
@@ -682,8 +698,12 @@ Label:
             set_delay_data()
         End If
         Exit Sub
-' Errors while reading patterns are dropped without a message.
+' A pattern file that cannot be read leaves the pattern data incomplete, so the net does not count
+' as loaded.
 Label:
+        errmes = All_Labels(3802, language)
+        NetzGeladen = False
+        FileClose(10)
     End Sub 'load_pat
     
     

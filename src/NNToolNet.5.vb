@@ -87,6 +87,8 @@ Partial Public Class NNToolNet
                     Next
                     ' xs() wird von setinput und xscale gefüllt 
                     setinput(inpvec, input_vek)
+                    ' setinput clears CorrectExe and sets errmes on a text in a numeric input.
+                    If Not CorrectExe Then Exit Sub
                     ' Order matters here: each step consumes the previous step's output, from raw
                     ' strings to network inputs, scaled inputs, raw outputs, rescaled outputs, and
                     ' finally strings per output.
@@ -162,6 +164,7 @@ Partial Public Class NNToolNet
                     Next
                     ' xs() wird von setinput und xscale gefüllt 
                     setinput(inpvec, input_vek)
+                    If Not CorrectExe Then Exit Sub
                     xscale(input_vek, value2)
                     Propagate(value2, value)
                     yrescale(value, value3)
@@ -253,6 +256,7 @@ Partial Public Class NNToolNet
                     Next
                     ' xs() wird von setinput und xscale gefüllt 
                     setinput(inpvec, input_vek)
+                    If Not CorrectExe Then Exit Sub
                     xscale(input_vek, value2)
                     Propagate(value2, value)
                     yrescale(value, value3)
@@ -418,7 +422,8 @@ Partial Public Class NNToolNet
                 If grund(jspalte) > 0 Then relerr(jspalte) = relerr(jspalte) / grund(jspalte) Else relerr(jspalte) = -100
                 ' The mean absolute error becomes a percentage of the output's range. Errors
                 ' summing to 6 over 3 weighted rows, with max - min = 20, give 2 / 20 * 100 = 10.
-                relerr(jspalte) = 100 * relerr(jspalte) / (max(outzuord(jspalte)) - min(outzuord(jspalte)))
+                ' The -100 of an output without rows stays as it is.
+                If grund(jspalte) > 0 Then relerr(jspalte) = 100 * relerr(jspalte) / (max(outzuord(jspalte)) - min(outzuord(jspalte)))
                 outtext1 = CStr(relerr(jspalte))
                 If lt = "T" Then relerrtest(jspalte) = relerr(jspalte)
             ElseIf outcount(jspalte) > 0 Then 'Output als Klassen vorhanden

@@ -21,10 +21,13 @@ Partial Public Class NNToolNet
 #Region " --- Netz laden(speicher_laden) --------------------------------"
     ''' <summary>
     ''' The order is required. Load_dsc sets m, n, l, mpb, datages, outanz and schrittzus, and the
-    ''' later steps size their arrays and choose their file layout from these.
+    ''' later steps size their arrays and choose their file layout from these, so nothing is loaded
+    ''' after a description that fails.
     ''' </summary>
     Private Sub Netz_ladenS()
+        ladefehlerdsc = 0
         Load_dsc()
+        If ladefehlerdsc = 1 Then Exit Sub
         Setdata()
         speicher_ladenS()
         read_lt_matrix()
@@ -260,6 +263,9 @@ Partial Public Class NNToolNet
 
     Private Sub speicher_ladenS()
         Dim i, j As Integer
+        ' A short or unreadable file ends at lesefehler, as a missing one does, with channel 10
+        ' closed.
+        On Error GoTo lesefehler
 
         ' From here on, filename names the .wgt file instead of the descriptor.
         filename = path & "\" & applicationname & ".wgt"
@@ -320,6 +326,10 @@ Partial Public Class NNToolNet
 
         FileClose(10)
         Return
+lesefehler:
+        errmes = All_Labels(3808, language)
+        CorrectExe = False
+        FileClose(10)
     End Sub
 #End Region
 
@@ -368,6 +378,7 @@ Partial Public Class NNToolNet
             LT_Konsistenz = True
             Return
         End If
+        FileClose(10)
         Exit Sub
 
 read_exit:

@@ -106,4 +106,87 @@ Public Class TrainingTests
         Assert.True(net.TestSetCorrelation(1) > 0.8)
     End Sub
 
+    ''' <summary>
+    ''' A test share below 2 is taken as 5 before the records are split.
+    ''' </summary>
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub Train_TestShareOneGivesShareFive(ByVal modus As Integer)
+        Dim net As New NNToolNet
+        Assert.True(net.NNOpenPatfileF(Kopie("demo.pat")))
+        net.Ausgang(4)
+        net.MinInnerNodes = 2 : net.MaxInnerNodes = 4
+        net.MinLernSteps = 50 : net.MaxLernSteps = 200 : net.LernStepSize = 50
+        net.TestSetMode = modus
+        net.TestSetShare = 1
+        Assert.True(net.LernenF(), net.NNErrorMessage)
+        Assert.True(net.CalcLernTestSetF())
+        Assert.Equal(12, net.TestSetCounts(1))
+        Assert.Equal(48, net.LernSetCounts(1))
+    End Sub
+
+    ''' <summary>
+    ''' A load that fails on a broken weight file, or that reads a learn/test file with more
+    ''' lines than it needs, leaves no file open for the next step of the same net; without data
+    ''' and learn/test file the net is not reported as loaded.
+    ''' </summary>
+    <Fact>
+    Public Sub Load_BrokenOrMissingSideFiles()
+        Dim dsc As String = DscDatei(Trainiert("demo.pat", 0, 4))
+        Dim net As New NNToolNet
+        Dim wgt As String = Path.ChangeExtension(dsc, ".wgt")
+        Dim gewichte() As String = File.ReadAllLines(wgt)
+        File.WriteAllLines(wgt, gewichte.Take(3))
+        Assert.False(net.NNLoadF(dsc))
+        File.WriteAllLines(wgt, gewichte)
+        Assert.True(net.NNLoadF(dsc))
+
+        File.AppendAllText(Path.ChangeExtension(dsc, ".lts"), "1" & Environment.NewLine)
+        Assert.True(net.NNLoadF(dsc))
+        Assert.True(net.NNOpenPatfileF(Kopie("demo.pat")))
+
+        File.Delete(Path.ChangeExtension(dsc, ".pat"))
+        File.Delete(Path.ChangeExtension(dsc, ".lts"))
+        Dim ohneDaten As New NNToolNet
+        Assert.False(ohneDaten.NNLoadF(dsc))
+        Assert.Equal(Label(3802), ohneDaten.NNErrorMessage)
+    End Sub
+
+    <Fact>
+    Public Sub Statistics_TextInNumericInput_FailsWithMessage()
+        Dim dsc As String = DscDatei(Trainiert("demo.pat", 0, 4))
+        Dim pat As String = Path.ChangeExtension(dsc, ".pat")
+        Dim zeilen() As String = File.ReadAllLines(pat)
+        zeilen(1) = "n/a" & zeilen(1).Substring(zeilen(1).IndexOf(";"c))
+        File.WriteAllLines(pat, zeilen)
+        Dim net As New NNToolNet
+        Assert.True(net.NNLoadF(dsc))
+        Assert.False(net.CalcLernTestSetF())
+        Assert.Equal(Label(3809), net.NNErrorMessage)
+    End Sub
+
+    ''' <summary>
+    ''' Records marked as test records count in the test set once more after their held-out
+    ''' predictions; a .cvt cut short fails the call, and once it is whole again the next call
+    ''' reads it.
+    ''' </summary>
+    <Fact>
+    Public Sub Statistics_CrossValidationWithMarkedTestRecordsAndShortCvt()
+        Dim net As NNToolNet = Trainiert("demo.pat", 3, 4)
+        For i As Integer = 1 To 5
+            net.LernTestEinteilung(i, 1) = 2
+        Next
+        Assert.True(net.CalcLernTestSetF())
+        Assert.Equal(65, net.TestSetCounts(1))
+
+        Dim cvt As String = Path.ChangeExtension(DscDatei(net), ".cvt")
+        Dim zeilen() As String = File.ReadAllLines(cvt)
+        File.WriteAllLines(cvt, zeilen.Take(10))
+        Record.Exception(Sub() net.CalcLernTestSetF())
+        File.WriteAllLines(cvt, zeilen)
+        Assert.True(net.CalcLernTestSetF())
+        Assert.Equal(65, net.TestSetCounts(1))
+    End Sub
+
 End Class
