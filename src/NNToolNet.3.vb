@@ -177,73 +177,76 @@ Partial Public Class NNToolNet
         'Datensätze ausgeben
         filename = path & "\" & applicationname & ".ptp"
 
-        Dim cw As StreamWriter = New StreamWriter(filename)
+        ' Using closes the file also when a value cannot be written, such as a text in a numeric
+        ' column.
+        Using cw As StreamWriter = New StreamWriter(filename)
 
-        Dim dz1, k, kum1, kum2 As String
+            Dim dz1, k, kum1, kum2 As String
 
-        Dim input As Single
-        Dim m1 As Integer
-        For l1 = 1 To datages
-            ' Only records marked "L" in SammelnautoS are written. Each line starts with a
-            ' space, then holds the input columns followed by the output columns.
-            If datasettyp(l1) = "L" Then
-                dz1 = " "
-                For inp = 1 To inpanz
-                    i = inpzuord(inp)
-                    m1 = clnum(i)
-                    If m1 = 0 Then
-                        If a(l1, i) = "" Then
-                            kum1 = 1.234 * 10 ^ 30
+            Dim input As Single
+            Dim m1 As Integer
+            For l1 = 1 To datages
+                ' Only records marked "L" in SammelnautoS are written. Each line starts with a
+                ' space, then holds the input columns followed by the output columns.
+                If datasettyp(l1) = "L" Then
+                    dz1 = " "
+                    For inp = 1 To inpanz
+                        i = inpzuord(inp)
+                        m1 = clnum(i)
+                        If m1 = 0 Then
+                            If a(l1, i) = "" Then
+                                kum1 = 1.234 * 10 ^ 30
 
-                        Else
-                            kum1 = a(l1, i)     '+ " "
-                        End If
-                        ' A missing numeric value is written as the marker 1.234E30 instead of
-                        ' a number, so each record line keeps the same column count.
-                        dz1 = dz1 & Str(kum1) & " "
-                    Else
-                        k = a(l1, i)
-                        For oa = 1 To m1
-                            kum1 = 0
-                            ' Class names of parameter i sit at clindex(i)+1 to
-                            ' clindex(i)+clnum(i) in clnames. The value becomes one column per
-                            ' class, with 1 for its own class and 0 for the others. For
-                            ' example, classes a, b and c with value b give 0 1 0.
-                            kum2 = clnames(clindex(i) + oa)
-                            If k = kum2 Then kum1 = 1
-                            ' An empty class value puts the missing marker in every one of its
-                            ' class columns, not just one.
-                            If k = "" Then kum1 = 1.234 * 10 ^ 30
+                            Else
+                                kum1 = a(l1, i)     '+ " "
+                            End If
+                            ' A missing numeric value is written as the marker 1.234E30 instead of
+                            ' a number, so each record line keeps the same column count.
                             dz1 = dz1 & Str(kum1) & " "
-                        Next oa
-                    End If
-                Next inp
-
-                For j = 1 To outanz
-                    i = outzuord(j)
-                    m1 = clnum(i)
-                    If m1 = 0 Then
-                        If a(l1, i) = "" Then
-                            kum1 = 1.234 * 10 ^ 30
                         Else
-                            kum1 = a(l1, i)
+                            k = a(l1, i)
+                            For oa = 1 To m1
+                                kum1 = 0
+                                ' Class names of parameter i sit at clindex(i)+1 to
+                                ' clindex(i)+clnum(i) in clnames. The value becomes one column per
+                                ' class, with 1 for its own class and 0 for the others. For
+                                ' example, classes a, b and c with value b give 0 1 0.
+                                kum2 = clnames(clindex(i) + oa)
+                                If k = kum2 Then kum1 = 1
+                                ' An empty class value puts the missing marker in every one of its
+                                ' class columns, not just one.
+                                If k = "" Then kum1 = 1.234 * 10 ^ 30
+                                dz1 = dz1 & Str(kum1) & " "
+                            Next oa
                         End If
-                        dz1 = dz1 & Str(kum1) & " "
-                    Else
-                        k = a(l1, i)
-                        For oa = 1 To m1
-                            kum1 = 0
-                            kum2 = clnames(clindex(i) + oa)
-                            If k = kum2 Then kum1 = 1
-                            If k = "" Then kum1 = 1.234 * 10 ^ 30
+                    Next inp
+
+                    For j = 1 To outanz
+                        i = outzuord(j)
+                        m1 = clnum(i)
+                        If m1 = 0 Then
+                            If a(l1, i) = "" Then
+                                kum1 = 1.234 * 10 ^ 30
+                            Else
+                                kum1 = a(l1, i)
+                            End If
                             dz1 = dz1 & Str(kum1) & " "
-                        Next oa
-                    End If
-                Next j
-                cw.WriteLine(dz1)
-            End If
-        Next l1
-        cw.Close()
+                        Else
+                            k = a(l1, i)
+                            For oa = 1 To m1
+                                kum1 = 0
+                                kum2 = clnames(clindex(i) + oa)
+                                If k = kum2 Then kum1 = 1
+                                If k = "" Then kum1 = 1.234 * 10 ^ 30
+                                dz1 = dz1 & Str(kum1) & " "
+                            Next oa
+                        End If
+                    Next j
+                    cw.WriteLine(dz1)
+                End If
+            Next l1
+            cw.Close()
+        End Using
 
         'Write weights to temporary file
         filename = path & "\" & applicationname & ".wgt"

@@ -463,8 +463,9 @@ Partial Public Class NNToolNet
                         ValiSetRelErr(j) = -100.0
                     End If
                     ' The mean absolute error is expressed as a percentage of the output range.
-                    ' Example: a mean of 2 over a range of 0..50 gives 4.
-                    ValiSetRelErr(j) = 100.0 * (ValiSetRelErr(j)) / (max(outzuord(j)) - min(outzuord(j)))
+                    ' Example: a mean of 2 over a range of 0..50 gives 4. The -100 of an output
+                    ' without records stays as it is.
+                    If ValiSetCount(j) > 0 Then ValiSetRelErr(j) = 100.0 * (ValiSetRelErr(j)) / (max(outzuord(j)) - min(outzuord(j)))
                 Else
                     If ValiSetCount(j) > 0 Then
                         ' Turns the hit count into a hit rate; -200 marks an output with no usable
