@@ -381,6 +381,8 @@ Partial Public Class NNToolNet
 
                 ' Und nun dieser Datensatz normieren und an das Netz geben
                 setinput(xin, inpvekt)
+                ' setinput clears CorrectExe and sets errmes on a text in a numeric input.
+                If Not CorrectExe Then Return False
                 xscale(inpvekt, expred1)   ' Input normieren
                 Propagate(expred1, xsrv)
                 yrescale(xsrv, ysrv)
