@@ -538,6 +538,7 @@ Friend Class NNToolMultiNet
         Next
         Exit Sub
 inputoutofindex:
+        FileClose(200)
         MsgBox(All_Labels(3704, language))
     End Sub
 
@@ -2010,6 +2011,7 @@ OpenFileTryError:
         FileClose(200)
         Exit Sub
 registroutofindex:
+        FileClose(200)
         MsgBox(All_Labels(3711, language))
     End Sub
     ''' <summary>

@@ -532,8 +532,9 @@ Friend Class NNUserModule
         UserModuleGeladen = True
         Exit Sub
 ' Any read or conversion error lands here with UserModuleGeladen still False, which is what
-' UMLoadF reports.
+' UMLoadF reports. The file is closed, so that number 1 is free for the next load or save.
 ErrorHandler:
+        FileClose(1)
     End Sub
     ''' <summary>
     ''' Index 0 of xin and yout is skipped. CDbl and CStr use the current culture, so the decimal

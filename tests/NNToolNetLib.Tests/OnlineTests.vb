@@ -21,6 +21,25 @@ Public Class OnlineTests
         Return Path.Combine(ordner, "online.mna")
     End Function
 
+    ''' <summary>
+    ''' Runs the action with a timer that counts and closes the modal message boxes it shows.
+    ''' </summary>
+    Private Shared Function Meldungen(ByVal aktion As Action) As Integer
+        Dim anzahl As Integer = 0
+        Dim uhr As New Timer With {.Interval = 50}
+        AddHandler uhr.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList()
+                    anzahl += 1
+                    f.Close()
+                Next
+            End Sub
+        uhr.Start()
+        aktion()
+        uhr.Stop()
+        Return anzahl
+    End Function
+
     <Fact>
     Public Sub Load_TakesNetsAndVariablesFromTheFile()
         Dim cs As New NNControlServer
@@ -66,6 +85,19 @@ Public Class OnlineTests
         Assert.Equal(0.5, cs.InputVariable(1))
         ' No offset before the first controller step.
         Assert.Equal(cs.PredictedVariable(1), cs.PredCorrVariable(1))
+    End Sub
+
+    <Fact>
+    Public Sub Load_AfterATruncatedUserModule_LoadsTheRepairedOne()
+        Dim mna As String = Anwendung()
+        Dim modul As String = Path.Combine(Path.GetDirectoryName(mna), "umrechnung.mod")
+        Dim inhalt() As String = File.ReadAllLines(modul)
+        File.WriteAllLines(modul, inhalt.Take(5))
+        ' The truncated module is reported once; the repaired one then loads without a message.
+        Assert.Equal(1, Meldungen(Sub() Call New NNControlServer().NNCSLoad(mna)))
+        File.WriteAllLines(modul, inhalt)
+        Dim cs As New NNControlServer
+        Assert.Equal(0, Meldungen(Sub() Assert.True(cs.NNCSLoad(mna), cs.ErrorMessage)))
     End Sub
 
     <Fact>
