@@ -2819,9 +2819,9 @@ Iterationsende:
             NNCSerrcode = 0
             LineRecord = Value
             linestring = LineRecord
-            ' Set to 1 on every call. GetFirstRecord then replaces it with the largest
-            ' control-input delay, but GetRecord does not change it.
-            ActualRecordShift = 1 'for multinet case with no registerfile, otherwise getrecord_getfirstsets correct value
+            ' Set to 1 before the first record only. GetFirstRecord then replaces it with the
+            ' largest control-input delay, which GetRecord keeps using for the later records.
+            If FirstRecordYes = True Then ActualRecordShift = 1 'for multinet case with no registerfile, otherwise getrecord_getfirstsets correct value
             If FirstRecordYes = True Then
                 GetFirstRecord(errorkenn)
                 FirstRecordYes = False

@@ -22,6 +22,16 @@ Public Class OnlineTests
     End Function
 
     ''' <summary>
+    ''' Replaces <paramref name="anzahl"/> lines of the application file from line <paramref name="ab"/> on (1-based).
+    ''' </summary>
+    Private Shared Sub Ersetzen(ByVal mna As String, ByVal ab As Integer, ByVal anzahl As Integer, ParamArray neu() As String)
+        Dim zeilen As List(Of String) = File.ReadAllLines(mna).ToList()
+        zeilen.RemoveRange(ab - 1, anzahl)
+        zeilen.InsertRange(ab - 1, neu)
+        File.WriteAllLines(mna, zeilen)
+    End Sub
+
+    ''' <summary>
     ''' Runs the action with a timer that counts and closes the modal message boxes it shows.
     ''' </summary>
     Private Shared Function Meldungen(ByVal aktion As Action) As Integer
@@ -98,6 +108,20 @@ Public Class OnlineTests
         File.WriteAllLines(modul, inhalt)
         Dim cs As New NNControlServer
         Assert.Equal(0, Meldungen(Sub() Assert.True(cs.NNCSLoad(mna), cs.ErrorMessage)))
+    End Sub
+
+    <Fact>
+    Public Sub EvaluateRecord_ControlInputDelayedBy2_ComesFromTheNewestRecord()
+        Dim mna As String = Anwendung()
+        ' Register of 3 rows; x2, the manipulated variable, with delay 2.
+        Ersetzen(mna, 43, 1, "3")
+        Ersetzen(mna, 57, 1, "2")
+        Dim cs As New NNControlServer
+        Assert.True(cs.NNCSLoad(mna), cs.ErrorMessage)
+        cs.EvaluateRecord = "1;0.5;0.3;A;2.15;2"
+        cs.EvaluateRecord = "2;0.5;0.6;A;2.15;2"
+        ' The largest control delay is the controller's present, as in TransferRecord.
+        Assert.Equal(0.6, cs.InputVariable(2))
     End Sub
 
     <Fact>
