@@ -1400,7 +1400,7 @@ Fehler:
                 If VarShift = ActualRecordShift - 1 Then
                     neu += 1
                 End If
-                If neu = index Then ActiveTargetVariableParameterIndex = PredictedVariableParameterIndex(i) : Exit For
+                If neu = index Then ActiveTargetVariableParameterIndex = PredictedVariableParameterIndex(ia) : Exit For
             Next i
         End Get
     End Property

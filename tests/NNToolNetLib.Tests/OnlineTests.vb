@@ -125,6 +125,18 @@ Public Class OnlineTests
     End Sub
 
     <Fact>
+    Public Sub ActiveTargets_TwoBoundsOnOneOutput_GiveThatOutputsParameter()
+        Dim mna As String = Anwendung()
+        ' Two targets on output z: at least zsoll (type 1) and at most zsoll (type 3), weights 1 and 1.
+        Ersetzen(mna, 71, 1, "1", "1")
+        Ersetzen(mna, 60, 4, "2", "1", "1", "6", "6", "1", "3")
+        Dim cs As New NNControlServer
+        Assert.True(cs.NNCSLoad(mna), cs.ErrorMessage)
+        Assert.Equal(2, cs.ActiveTargetVariablesCount)
+        Assert.Equal(cs.PredictedVariableParameterIndex(1), cs.ActiveTargetVariableParameterIndex(2))
+    End Sub
+
+    <Fact>
     Public Sub TransferRecord_SetsManipulatedVariableTowardTarget()
         Dim cs As New NNControlServer
         Assert.True(cs.NNCSLoad(Anwendung()))
