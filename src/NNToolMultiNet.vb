@@ -849,7 +849,7 @@ inputoutofindex:
             InputFileColumnCounts = MNInputFileSpaltenCount
         End Get
         Set(ByVal Value As Integer)
-            MNInputFileSpaltenCount = InputFileColumnCounts
+            MNInputFileSpaltenCount = Value
         End Set
     End Property
     Public ReadOnly Property InputFileNamesLine() As Integer
@@ -2399,9 +2399,9 @@ Iterationsende:
         For i = 1 To StellAnzNum
             Stellvalue(i) = XCont(i)
         Next
-        ' ZF is the cost of the last trial point. ZFNorm is that cost as a fraction of the
-        ' starting cost, and regler turns it into Reduktionsfaktor.
-        ZF = tmpwert
+        ' ZF is the cost at the returned point. ZFNorm is the last trial's cost as a fraction of
+        ' the starting cost, and regler turns it into Reduktionsfaktor.
+        ZF = ZielFu(XCont)
         ZFNorm = ZFDiff
         itera = counter
 
@@ -2651,7 +2651,7 @@ Iterationsende:
         BerechnungsanzNum = 1 'hier vereinfachung durch Herausnehmen des Registerdownshift
         OutputAnz = NetOutputCounts(NetCounts)
         ReDim xcomp(InputAnz)
-        ReDim yout(OutputAnz)
+        ReDim yout(AllOutputCounts)
 
         For SpaltenIndex = 1 To InputAnz
             InputNummer = RegInpzuord(SpaltenIndex)
@@ -2674,7 +2674,7 @@ Iterationsende:
                 ' An empty target gives a difference of 0, so the offset decays toward 0 by (1 -
                 ' OffSetAlpha) on each call.
                 If yOutTargetVector(SpaltenIndex) <> "" Then 'Registerfile vorhanden
-                    DeltaY = CDbl(yOutTargetVector(SpaltenIndex)) - CDbl(yout(SpaltenIndex))
+                    DeltaY = CDbl(yOutTargetVector(SpaltenIndex)) - CDbl(yout(AllOutputCounts - OutputAnz + SpaltenIndex))
                 End If
                 ' Exponential smoothing. Example: alpha 0.2, previous offset 1, target 10 and
                 ' prediction 8 give 0.2*2 + 0.8*1 = 1.2. OffSetAlpha 1 uses only the newest
@@ -2708,7 +2708,7 @@ Iterationsende:
                 parindex = 0
                 For i = 1 To .InputCount
                     For j = 1 To MNInputFileSpaltenCount
-                        If InputFileColumnTyp(j) = -i Then RegisterInpZuord(i) = j
+                        If InputFileColumnTyp(j) = i Then RegisterInpZuord(i) = j
                     Next
                     RegisterInpShift(i) = 0
                 Next

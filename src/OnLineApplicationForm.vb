@@ -832,7 +832,7 @@ Fehler:
         ' Kennzahlen
         Me.TextBox10.Text = CStr(MNA.NNCSerrcounter)
         Me.TextBox10.BackColor = Color.LightGreen
-        If MNA.NNCSerrcounter < 0 Then Me.TextBox10.BackColor = Color.LightGreen
+        If MNA.NNCSerrcounter < 0 Then Me.TextBox10.BackColor = Color.Red
         If MNA.NNCSerrcounter = -4242 Then Me.TextBox10.Text = CStr(datensatz1)
         Me.TextBox11.Text = Sformat(MNA.Restabw, 2)
         Me.TextBox12.Text = CStr(MNA.Iterationsschritte)
@@ -929,8 +929,8 @@ Fehler:
             ' With no comparison selected, the target defaults to "=".
             If y < 1 Then y = 2
             'Typunterschied vergleichen
-            zpos = .MultiOutzuord(1, k) 'Layer
-            i = .MultiClnum(1, zpos)
+            zpos = .MultiOutzuord(.NetCounts, k) 'Layer
+            i = .MultiClnum(.NetCounts, zpos)
             ' Class outputs cannot be targets.
             If i > 0 Then
                 MsgBox(All_Labels(4048, language))
@@ -1168,6 +1168,7 @@ Fehler:
                 ' saved configuration.
                 If .OutputFile = "" Then .OutputFile = NNToolNet.pathfile(a1) & "\" & NNToolNet.appfile(a1) & "_output.txt"
                 ' Ist OutputNetNumber definiert ?
+                knotenstatus = 1
                 For i = 1 To .NetCounts
                     netyp = .OutputNetNumber(i)
                     If netyp > 0 Then
