@@ -4,11 +4,6 @@ Imports Microsoft.VisualBasic
 
 Partial Public Class NNToolNet
 
-#Region "Private Variables"
-  'Analyse (Statistics)
-  'Lernparameter
-#End Region
-
 #Region "Analyser"
   ''' <summary>
   ''' Sorts each column into numeric or category, fills its statistics and rebuilds the class-name
