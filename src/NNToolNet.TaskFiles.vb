@@ -38,8 +38,8 @@ Partial Public Class NNToolNet
                 If clnum(i) = 0 Then
                     e = e + 1
                     inptranstype(e) = transformtype(i)
-                    inpmin(e) = CSng(min(i))
-                    inpmax(e) = CSng(max(i))
+                    inpmin(e) = min(i)
+                    inpmax(e) = max(i)
                     inpmittel(e) = mittel(i)
                     inpstdabw(e) = stdabw(i)
                 End If
@@ -66,8 +66,8 @@ Partial Public Class NNToolNet
                 If clnum(k1) = 0 Then
                     e = e + 1
                     outtranstype(e) = transformtype(k1)
-                    Outmin(e) = CSng(min(k1))
-                    outmax(e) = CSng(max(k1))
+                    Outmin(e) = min(k1)
+                    outmax(e) = max(k1)
                     outmittel(e) = mittel(k1)
                     outstdabw(e) = stdabw(k1)
                 Else
