@@ -14,8 +14,7 @@ Partial Public Class NNToolNet
         Dimension_Global_FieldsS()
 
         ReDim inpvekt(m), xs(mpb), ys(l), outvekt(l), yresc(l)
-        Dim zuord(l) As Single
-        Dim e, ec, a, i, j, zsuord, l1 As Integer
+        Dim e, ec, a, i, j, l1 As Integer
         Dim svar, avar As String
         ec = 0
         a = 0
@@ -154,7 +153,6 @@ Partial Public Class NNToolNet
 
     Private Sub rausschreibenS()
         Dim i, l1, inp, oa, j As Integer
-        Dim dum As String
 
         ' The .tsk lists the path, the name and then the .wgt, .ptp, .dsc, .pro and .lts
         ' paths, one per line, in this fixed order.
@@ -183,7 +181,6 @@ Partial Public Class NNToolNet
 
             Dim dz1, k, kum1, kum2 As String
 
-            Dim input As Single
             Dim m1 As Integer
             For l1 = 1 To datages
                 ' Only records marked "L" in SammelnautoS are written. Each line starts with a
@@ -373,8 +370,7 @@ merrori:
     Private Sub rausschreiben_dsc()
         On Error GoTo merrori
 
-        Dim i, j, k, i1, l1, j1, k1, l2, m1 As Integer
-        Dim d As String
+        Dim i, i1, j1 As Integer
         filename = path & "\" & applicationname & ".dsc"
         FileOpen(10, filename, OpenMode.Output)
 

@@ -393,7 +393,7 @@ Partial Public Class NNToolNet
     End Function
 
     Private Sub OpenPatFile()
-        Dim laenge, PatFileLen, maxlaenge, n0, pos, stop_flag As Int32
+        Dim laenge, PatFileLen, maxlaenge, n0, stop_flag As Int32
         Dim filenamep As String, completefile As String
         Dim i As Int32
         PatFileOpen = False
@@ -693,7 +693,7 @@ L1:
     End Sub
     Private Sub inout()
 
-        Dim i, j, k, ipos, opos As Int32
+        Dim i, j, ipos, opos As Int32
         m = 0
         inpanz = 0
         ' m is the number of input nodes. A parameter with clnum > 0 takes one node per class,
@@ -762,7 +762,7 @@ L1:
         Next i
         If namenzeile > 0 Then  ' nur in diesem Fall enthaelt Pat-File Parameternamen
             Dim pos1, pos2, Look As Integer
-            Dim cnamen, apfin As String
+            Dim cnamen As String
             linestring = LineInput(10) ' Read line into variable.
             ' Lesen der Strings fuer namen()
             If ModusParameterUmlaute = 0 Then linestring = StringNormalizer(linestring)
@@ -807,7 +807,7 @@ L1:
 
     Private Sub readpattern()
 
-        Dim zzl, raus As Int32
+        Dim zzl As Int32
         Dim linestring As String
         Dim laenge As Int32
         ReDim a(datages, paramsges)
