@@ -791,7 +791,6 @@ Partial Public Class NNToolNet
 #Region "Training Methods"
   Private Sub Lernen()
     Dim ltf, testdaten, lerndaten As Integer
-    Dim j As Integer
     Dim x As String
 
     ' Any runtime error below ends with message 172 and CorrectExe False.
@@ -832,9 +831,9 @@ Partial Public Class NNToolNet
     Dim cmdline As String = """" & x & """ " & """" & TaskFileName & """"
     If LernenUnVisible Then
       ' Shell waits for the engine to exit, so Load_net reads the .dsc only after the run.
-      j = Shell(cmdline, AppWinStyle.Hide, True)
+      Shell(cmdline, AppWinStyle.Hide, True)
     Else
-      j = Shell(cmdline, AppWinStyle.NormalFocus, True)
+      Shell(cmdline, AppWinStyle.NormalFocus, True)
     End If
     CorrectExe = True
     filename = path & "\" & applicationname & ".dsc"

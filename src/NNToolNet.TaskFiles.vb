@@ -15,7 +15,6 @@ Partial Public Class NNToolNet
 
         ReDim inpvekt(m), xs(mpb), ys(l), outvekt(l), yresc(l)
         Dim e, ec, a, i, j, l1 As Integer
-        Dim svar, avar As String
         ec = 0
         a = 0
         ' Inputs are parameters with ea "E" and outputs those with ea "A". Both must have ap
@@ -33,7 +32,6 @@ Partial Public Class NNToolNet
         e = 0
         For i = 1 To paramsges
             If ea(i) = "E" And ap(i) = "A" Then
-                avar = clnum(i)
                 If clnum(i) = 0 Then
                     e = e + 1
                     inptranstype(e) = transformtype(i)
@@ -51,8 +49,6 @@ Partial Public Class NNToolNet
                         inpmin(e) = 0
                         inpmax(e) = 1
                         inptranstype(e) = 1
-                        svar = inpmin(e)
-                        avar = inpmax(e)
                     Next j
                 End If
             End If

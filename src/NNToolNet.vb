@@ -352,7 +352,6 @@ Partial Public Class NNToolNet
                 c0 = -1.0E+38
                 For j = 1 To n
                     c = Feld(j)
-                    Dim cabs As Single = Abs(c)
                     If c > c0 Then
                         i0 = j
                         c0 = c
@@ -394,7 +393,7 @@ Partial Public Class NNToolNet
 
     Private Sub OpenPatFile()
         Dim laenge, PatFileLen, maxlaenge, n0, stop_flag As Int32
-        Dim filenamep As String, completefile As String
+        Dim filenamep As String
         Dim i As Int32
         PatFileOpen = False
         ' Any error here or in readnames/readpattern, such as a missing file, ends at L1 with
@@ -403,7 +402,6 @@ Partial Public Class NNToolNet
         ' The file name is rebuilt from path and applicationname, so any extension given by the
         ' caller is replaced by ".pat".
         filenamep = path + "\" + applicationname + ".pat"
-        completefile = filenamep
         FileOpen(10, filenamep, OpenMode.Input)
         datages = 0
         PatFileLen = 0
