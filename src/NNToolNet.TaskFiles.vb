@@ -271,9 +271,7 @@ Partial Public Class NNToolNet
     Private Sub write_lt_matrix()
         On Error GoTo merrori
 
-        Dim d As String
-        d = path & "\" & applicationname & ".lts"
-        Dim cw As StreamWriter = New StreamWriter(d)
+        Dim cw As StreamWriter = New StreamWriter(path & "\" & applicationname & ".lts")
 
         Dim i, j As Integer
 
@@ -313,9 +311,7 @@ merrori:
     Private Sub write_lt_matrix_alt()
         On Error GoTo merrori
 
-        Dim d As String
-        d = path & "\" & applicationname & ".lts"
-        FileOpen(10, d, OpenMode.Output)
+        FileOpen(10, path & "\" & applicationname & ".lts", OpenMode.Output)
 
         Dim i, j As Integer
 

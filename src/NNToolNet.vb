@@ -282,15 +282,13 @@ Partial Public Class NNToolNet
     ''' </summary>
     Friend Shared Function pathfile(ByVal filen As String) As String
         Dim npos, ppos As Int32
-        Dim pf As String
         npos = 1
         ppos = 0
         While npos > 0
             ppos = npos
             npos = InStr(npos + 1, filen.Replace("/", "\"), "\")
         End While
-        pf = Left(filen, ppos - 1)
-        Return pf
+        Return Left(filen, ppos - 1)
     End Function
     ''' <summary>
     ''' Returns the text after the last dot. Example: "x.pat" gives "pat".
