@@ -132,17 +132,17 @@ Partial Public Class NNToolNet
   Friend Shared Sub Statistik(ByVal a() As Double, ByRef n As Integer, ByRef min As Double, ByRef max As Double, ByRef mittel As Double, ByRef stdabw As Double, ByRef median As Double)
     Dim i As Integer
     Dim s As Double
-    Array.Sort(a, 1 + 0, n + 0)
-    min = a(1 + 0)
-    max = a(n + 0)
+    Array.Sort(a, 1, n)
+    min = a(1)
+    max = a(n)
     s = 0
     For i = 1 To n
-      s = s + a(i + 0)
+      s = s + a(i)
     Next
     mittel = s / n
     s = 0
     For i = 1 To n
-      s = s + (a(i + 0) - mittel) ^ 2
+      s = s + (a(i) - mittel) ^ 2
     Next
 
     ' Sample standard deviation, divided by n-1.
@@ -151,9 +151,9 @@ Partial Public Class NNToolNet
     If i = 0 Then
       ' Even n averages the two middle values: for 1,2,3,4 the median is (2+3)/2 = 2.5. Odd n
       ' takes the middle value: for 1..5 it is a(3).
-      median = (a(n \ 2 + 0) + a(n \ 2 + 1 + 0)) / 2.0#
+      median = (a(n \ 2) + a(n \ 2 + 1)) / 2.0#
     Else
-      median = a((n + 1) \ 2 + 0)
+      median = a((n + 1) \ 2)
     End If
   End Sub
 
@@ -166,12 +166,12 @@ Partial Public Class NNToolNet
     Dim t As Double
     Dim y As Integer
     Dim x As Integer
-    x = first : y = last : z = a((first + last) \ 2 + 0)
+    x = first : y = last : z = a((first + last) \ 2)
     Do
-      While a(x + 0) < z : x = x + 1 : End While
-      While a(y + 0) > z : y = y - 1 : End While
+      While a(x) < z : x = x + 1 : End While
+      While a(y) > z : y = y - 1 : End While
       If x <= y Then
-        t = a(x + 0) : a(x + 0) = a(y + 0) : a(y + 0) = t
+        t = a(x) : a(x) = a(y) : a(y) = t
         x = x + 1 : y = y - 1
       End If
     Loop While x <= y
@@ -409,12 +409,12 @@ Partial Public Class NNToolNet
 #Region "Training Result Properties"
   Public ReadOnly Property RelativeError(ByVal i As Integer) As Double
     Get
-      RelativeError = relerr(i + 0)
+      RelativeError = relerr(i)
     End Get
   End Property
   Public ReadOnly Property LernSetRelativeError(ByVal i As Integer) As Double
     Get
-      LernSetRelativeError = LernSetRelErr(i + 0)
+      LernSetRelativeError = LernSetRelErr(i)
     End Get
   End Property
   Public ReadOnly Property LernSetPredictionQuality(ByVal j As Integer) As Integer
@@ -457,62 +457,62 @@ Partial Public Class NNToolNet
 
   Public ReadOnly Property TestSetRelativeError(ByVal i As Integer) As Double
     Get
-      TestSetRelativeError = TestSetRelErr(i + 0)
+      TestSetRelativeError = TestSetRelErr(i)
     End Get
   End Property
   Public ReadOnly Property LernSetAbsoluteError(ByVal i As Integer) As Double
     Get
       ' The relative error is a percentage of the output's min-max range. Example: range 10..60
       ' with 4 gives 2.0.
-      LernSetAbsoluteError = LernSetRelErr(i + 0) * (max(outzuord(i + 0)) - min(outzuord(i + 0))) / 100.0
+      LernSetAbsoluteError = LernSetRelErr(i) * (max(outzuord(i)) - min(outzuord(i))) / 100.0
     End Get
   End Property
 
   Public ReadOnly Property TestSetAbsoluteError(ByVal i As Integer) As Double
     Get
-      TestSetAbsoluteError = TestSetRelErr(i + 0) * (max(outzuord(i + 0)) - min(outzuord(i + 0))) / 100.0
+      TestSetAbsoluteError = TestSetRelErr(i) * (max(outzuord(i)) - min(outzuord(i))) / 100.0
     End Get
   End Property
 
   Public ReadOnly Property LernSetCorrelation(ByVal i As Integer) As Double
     Get
-      LernSetCorrelation = LernSetKorr(i + 0)
+      LernSetCorrelation = LernSetKorr(i)
     End Get
   End Property
 
   Public ReadOnly Property TestSetCorrelation(ByVal i As Integer) As Double
     Get
-      TestSetCorrelation = TestSetKorr(i + 0)
+      TestSetCorrelation = TestSetKorr(i)
     End Get
   End Property
   Public ReadOnly Property LernSetACoefficient(ByVal i As Integer) As Double
     Get
-      LernSetACoefficient = LernSetAKoeff(i + 0)
+      LernSetACoefficient = LernSetAKoeff(i)
     End Get
   End Property
   Public ReadOnly Property LernSetBCoefficient(ByVal i As Integer) As Double
     Get
-      LernSetBCoefficient = LernSetBKoeff(i + 0)
+      LernSetBCoefficient = LernSetBKoeff(i)
     End Get
   End Property
   Public ReadOnly Property TestSetACoefficient(ByVal i As Integer) As Double
     Get
-      TestSetACoefficient = TestSetAKoeff(i + 0)
+      TestSetACoefficient = TestSetAKoeff(i)
     End Get
   End Property
   Public ReadOnly Property TestSetBCoefficient(ByVal i As Integer) As Double
     Get
-      TestSetBCoefficient = TestSetBKoeff(i + 0)
+      TestSetBCoefficient = TestSetBKoeff(i)
     End Get
   End Property
   Public ReadOnly Property LernSetCounts(ByVal i As Integer) As Integer
     Get
-      LernSetCounts = LernSetCount(i + 0)
+      LernSetCounts = LernSetCount(i)
     End Get
   End Property
   Public ReadOnly Property TestSetCounts(ByVal i As Integer) As Integer
     Get
-      TestSetCounts = TestSetCount(i + 0)
+      TestSetCounts = TestSetCount(i)
     End Get
   End Property
 
@@ -530,43 +530,43 @@ Partial Public Class NNToolNet
 
   Public ReadOnly Property OutputNames(ByVal i As Integer) As String
     Get
-      OutputNames = namen(outzuord(i + 0) + 0)
+      OutputNames = namen(outzuord(i))
     End Get
   End Property
 
   Public ReadOnly Property OutputParentIndex(ByVal i As Integer) As Integer
     Get
-      OutputParentIndex = outzuord(i + 0)
+      OutputParentIndex = outzuord(i)
     End Get
   End Property
 
   Public ReadOnly Property OutputMin(ByVal i As Integer) As Single
     Get
       Dim j As Integer
-      j = outzuord(i + 0)
-      OutputMin = min(j + 0)
+      j = outzuord(i)
+      OutputMin = min(j)
     End Get
   End Property
 
   Public ReadOnly Property OutputMax(ByVal i As Integer) As Single
     Get
       Dim j As Integer
-      j = outzuord(i + 0)
-      OutputMax = max(j + 0)
+      j = outzuord(i)
+      OutputMax = max(j)
     End Get
   End Property
 
   Public ReadOnly Property OutputMittel(ByVal i As Integer) As Single
     Get
       Dim j As Integer
-      j = outzuord(i + 0)
-      OutputMittel = mittel(j + 0)
+      j = outzuord(i)
+      OutputMittel = mittel(j)
     End Get
   End Property
 
   Public ReadOnly Property OutputClassCount(ByVal i As Integer) As Integer
     Get
-      OutputClassCount = clnum(outzuord(i + 0))
+      OutputClassCount = clnum(outzuord(i))
     End Get
   End Property
 
@@ -593,10 +593,10 @@ Partial Public Class NNToolNet
       c = 0
       result = "unknown"
       For j = 1 To outanz
-        k = outzuord(j + 0)
+        k = outzuord(j)
         If clnum(k) = 0 Then
           c = c + 1
-          Dim n As String = namen(outzuord(j + 0))
+          Dim n As String = namen(outzuord(j))
           If c = i Then
             result = n
             Exit For
@@ -619,8 +619,8 @@ Partial Public Class NNToolNet
   Public ReadOnly Property OutputClNum(ByVal i As Integer) As Integer
     Get
       Dim j As Integer
-      j = outzuord(i + 0)
-      OutputClNum = clnum(j + 0)
+      j = outzuord(i)
+      OutputClNum = clnum(j)
     End Get
   End Property
 
@@ -634,7 +634,7 @@ Partial Public Class NNToolNet
       c = 0
       result = ""
       For j = 1 To outanz
-        k = outzuord(j + 0)
+        k = outzuord(j)
         If clnum(k) = 0 Then
           c = c + 1
           If c = i Then
@@ -665,7 +665,7 @@ Partial Public Class NNToolNet
       Dim result As Integer
       c = 0
       For j = 1 To outanz
-        k = outzuord(j + 0)
+        k = outzuord(j)
         If clnum(k) = 0 Then
           c = c + 1
           If c = i Then
