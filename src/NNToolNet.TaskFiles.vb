@@ -1,8 +1,5 @@
 Imports System
-#If Not PocketPC And Not Smartphone Then
-#End If
 Imports System.IO
-Imports NNToolNetLib.Memory
 
 Imports NNToolNetLib.ModuleCommonVariables
 
