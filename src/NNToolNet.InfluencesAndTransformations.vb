@@ -171,7 +171,7 @@ Partial Public Class NNToolNet
     ''' iozuordnung is present. Unlinked inputs may be empty.
     ''' </summary>
     Private Sub CountAvailData()
-        Dim i, j, k, l, z, output As Integer
+        Dim i, j, k, z, output As Integer
         Dim val As String
         ReDim outcountdata(outanz)
         For j = 1 To outanz
@@ -368,7 +368,7 @@ Partial Public Class NNToolNet
     ''' "X  (-2)", with delayptr reduced by 0 and 2.
     ''' </summary>
     Friend Sub SetTotzeiten()
-        Dim h1, h2, i, j, src, dest, anztot, val As Integer
+        Dim h1, j, src, dest, anztot, val As Integer
         Dim nam() As String
         Dim eapara() As String
         Dim appara() As String
