@@ -43,7 +43,7 @@ Partial Public Class NNToolNet
         Dim outvec() As String ' Vektor f. VB.Strings
         Dim inpvec() As String ' Vektor f. VB.String-Inputs
         Dim ssatz As Integer
-        Dim test1, test2 As String
+        Dim test1 As String
 
         'Neue static Variable für TEST_auto_S 20.4.2007
         Dim inputrichtig, zeilenrichtig As Integer 'für TEST_auto_S
@@ -130,7 +130,6 @@ Partial Public Class NNToolNet
                                         Results(outcount(jspalte), 2 * jspalte - 1) = a(zeile, z)
                                         test1 = Results(outcount(jspalte), 2 * jspalte - 1)
                                         Results(outcount(jspalte), 2 * jspalte) = outvec(jspalte)
-                                        test2 = Results(outcount(jspalte), 2 * jspalte)
                                     Else
                                         Results(outcount(jspalte), 2 * jspalte - 1) = a(zeile, z)
                                         Results(outcount(jspalte), 2 * jspalte) = outvec(jspalte)
@@ -190,7 +189,6 @@ Partial Public Class NNToolNet
                                     Results(outcount(jspalte), 2 * jspalte - 1) = a(zeile, z)
                                     test1 = Results(outcount(jspalte), 2 * jspalte - 1)
                                     Results(outcount(jspalte), 2 * jspalte) = outvec(jspalte)
-                                    test2 = Results(outcount(jspalte), 2 * jspalte)
                                 Else
                                     Results(outcount(jspalte), 2 * jspalte - 1) = a(zeile, z)
                                     Results(outcount(jspalte), 2 * jspalte) = outvec(jspalte)
@@ -279,7 +277,6 @@ Partial Public Class NNToolNet
                                 Results(outcount(jspalte), 2 * jspalte - 1) = a(zeile, z)
                                 test1 = Results(outcount(jspalte), 2 * jspalte - 1)
                                 Results(outcount(jspalte), 2 * jspalte) = outvec(jspalte)
-                                test2 = Results(outcount(jspalte), 2 * jspalte)
                             Else
                                 Results(outcount(jspalte), 2 * jspalte - 1) = a(zeile, z)
                                 Results(outcount(jspalte), 2 * jspalte) = outvec(jspalte)
@@ -401,7 +398,6 @@ Partial Public Class NNToolNet
         t = 0
         For jspalte = 1 To outanz
             z = outzuord(jspalte)
-            test2 = outcount(jspalte)
             relerr(jspalte) = 0
             ptr = 0
             If clnum(z) = 0 Then 'nummerischer Output mit Gewichtung

@@ -37,7 +37,7 @@ Partial Public Class NNToolNet
 
 #Region " --- Load_dsc --------------------"
     Private Sub Load_dsc()
-        Dim lb, h As String
+        Dim lb As String
         Dim i, j, k As Integer
 
         Try
@@ -223,7 +223,6 @@ Partial Public Class NNToolNet
                 For j = 1 To l
                     Input(7, korrbest(j))
                 Next j
-                h = ""
                 ' A missing or unreadable errbest entry becomes -100, and reading continues with
                 ' the next entry.
                 For j = 1 To l

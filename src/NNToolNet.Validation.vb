@@ -30,10 +30,8 @@ Partial Public Class NNToolNet
 
         Dim InputSetRaw(inpanz) As String
         Dim OutputSet As String() = New String(outanz) {}
-        Dim OutputSetVal(outanz) As Single
 
         Dim OptBestPatPred As Single
-        Dim xs1(l), xs2(l), xde(l) As Single
         Dim ex(mpb), ex1(mpb) As Single
         Dim xsrv(l), ysrv(l) As Single
         Dim absdif As Single
@@ -269,7 +267,6 @@ Partial Public Class NNToolNet
     Private Sub create_disfile()
         Dim Anzahl As Integer
         Dim dk, fvn As String
-        Dim d As Integer
         ' Two percent of the records, clamped to 5..10. Example: 300 records give 6, 100 give 5,
         ' 1000 give 10.
         Anzahl = Int(0.02 * datages)
@@ -288,7 +285,7 @@ Partial Public Class NNToolNet
         ChDir(installverz)
         dk = installverz & "\nndistri.exe"
         ' With Wait True and Timeout -1, Shell blocks until nndistri.exe has exited.
-        d = Shell(dk, AppWinStyle.NormalFocus, True, -1)
+        Shell(dk, AppWinStyle.NormalFocus, True, -1)
     End Sub
 
     'copy of the patternfile data into the supplied array
@@ -332,12 +329,10 @@ Partial Public Class NNToolNet
         Dim i, j, k, n, ok As Integer
         Dim xin() As String
         Dim inpvekt(m) As Single
-        Dim xs(l), xres(l) As Single
 
         Dim yout() As String
         Dim xsrv(l), ysrv(l) As Single
-        Dim expred(l), expred1(mpb) As Single
-        Dim xvali1(), yvali1() As Single
+        Dim expred1(mpb) As Single
         Dim xvali(), yvali() As Double
         Dim x3, x4 As Single
         Dim klasse As String
@@ -349,8 +344,6 @@ Partial Public Class NNToolNet
             ' packed per output up to ValiSetCount(j), and ValiSetPointer holds the record index
             ' for each row.
             ReDim ValiSetResults(DataGes, 2 * outanz)
-            ReDim xvali1(DataGes)
-            ReDim yvali1(DataGes)
             ReDim ValiSetPointer(DataGes, outanz)
             ReDim ValiSetCount(outanz)
             ReDim ValiSetKorr(outanz)
