@@ -735,8 +735,7 @@ falscheingabe:
     ReadOnly Property InputNames(ByVal i As Integer) As String
         ' Labelname des Eingabefeldes (Eingabe Iz-Wert von 1-x)
         Get
-            Dim parentptr As Integer = inpzuord(i)
-            InputNames = namen(parentptr)
+            InputNames = namen(inpzuord(i))
         End Get
 
     End Property
@@ -752,18 +751,14 @@ falscheingabe:
     ReadOnly Property InputMin(ByVal i As Integer) As Single
         ' Minimum des Parentarrays von Iz (Übergabe 1-x).
         Get
-            Dim help As Integer
-            help = inpzuord(i)
-            InputMin = min(help)
+            InputMin = min(inpzuord(i))
         End Get
 
     End Property
     ReadOnly Property InputMax(ByVal i As Integer) As Single
         ' Maximum  des Parentarrays von Iz (Übergabe 1-x).
         Get
-            Dim help As Integer
-            help = inpzuord(i)
-            InputMax = max(help)
+            InputMax = max(inpzuord(i))
         End Get
 
     End Property
@@ -771,9 +766,7 @@ falscheingabe:
     ReadOnly Property InputMittel(ByVal i As Integer) As Single
         ' Mittelwert des Parentarrays  von Iz (Übergabe 1-x).
         Get
-            Dim help As Integer
-            help = inpzuord(i)
-            InputMittel = mittel(help)
+            InputMittel = mittel(inpzuord(i))
         End Get
 
     End Property
@@ -790,9 +783,7 @@ falscheingabe:
     ReadOnly Property InputClNames(ByVal i As Integer, ByVal j As Integer) As String
         ' Name der j-ten Klasse der Parentstrings von Iz (Übergabe von j,i beides 1-x)
         Get
-            Dim zsp As Integer
-            zsp = inpzuord(i)
-            InputClNames = clnames(clindex(zsp) + j)
+            InputClNames = clnames(clindex(inpzuord(i)) + j)
         End Get
     End Property
 

@@ -522,7 +522,6 @@ Partial Public Class NNToolNet
         Dim i, j, k As Integer
         Dim q, p As Single
         Dim maxdelay As Single
-        Dim tempstr As String
         Dim breaklength As Integer
         ' Initialisierung
 
@@ -540,8 +539,7 @@ Partial Public Class NNToolNet
 
         For aktDataline = 1 To datages
             For j = 1 To spaltenzahl
-                tempstr = a(aktDataline, j)
-                valt(aktDataline, j) = tempstr
+                valt(aktDataline, j) = a(aktDataline, j)
             Next j
         Next aktDataline
 
@@ -679,11 +677,8 @@ Partial Public Class NNToolNet
 
     Public ReadOnly Property OutputClNames(ByVal i As Integer, ByVal j As Integer) As String
         Get
-            Dim v As Integer
-
-            v = outzuord(i)
             ' j is the 1-based class within output i's cluster, offset from clindex.
-            OutputClNames = clnames(clindex(v) + j)
+            OutputClNames = clnames(clindex(outzuord(i)) + j)
         End Get
     End Property
 

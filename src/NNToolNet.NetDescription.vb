@@ -342,10 +342,8 @@ lesefehler:
         ReDim lerntestmatrix(datages, outanz)
         ReDim Datensatzgewichte(datages)
         Dim j, i As Integer
-        Dim h As String
 
-        h = path & "\" & applicationname & ".lts"
-        FileOpen(10, h, OpenMode.Input)
+        FileOpen(10, path & "\" & applicationname & ".lts", OpenMode.Input)
         For j = 1 To datages
             For i = 1 To outanz
                 Input(10, lerntestmatrix(j, i))
