@@ -49,7 +49,7 @@ Partial Public Class NNToolNet
         ' The placeholders grow with j (1e20, 2e20, ...), so the table is already in ascending
         ' order before any real distance is inserted.
         For j = 1 To 10
-            abstand(j) = CDbl(j) * CDbl(1.0E+20)
+            abstand(j) = CDbl(j) * 1.0E+20
             bestpat(j) = 0
         Next
 
