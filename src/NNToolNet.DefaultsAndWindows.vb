@@ -1,28 +1,5 @@
 Partial Public Class NNToolNet
 
-#Region "Lib Variables (internal)"
-
-    'umgehung probleme mit data form:
-
-#End Region
-
-#Region "Defaultwerte"
-
-#End Region
-
-#Region "Class Definitions"
-
-#End Region
-
-#Region "lib Variables"
-
-    'Modelldim.
-
-    'variablen für den NN-Analyse-Algo NB
-
-    'Neu ab Version 2.1.x
-#End Region
-
 #Region "lib Command Selector"
 
 

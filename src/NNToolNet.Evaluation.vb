@@ -6,14 +6,6 @@ Imports System.Math
 
 Partial Public Class NNToolNet
 
-    'internal variables
-
-    'private variables
-
-    'Vars for prototype nets
-
-    'Crossval-Vars
-
     ''' <summary>
     ''' Computes predictions and per-output error statistics for the learn set (lt = "L") or the
     ''' test set (lt = "T"). schrittzus picks how rows are split: 0 interleaves them, 1 takes the

@@ -3,24 +3,6 @@ Imports System.Math
 
 Partial Public Class NNToolNet
 
-    ' X-Data
-    ' Min-Max-Transformierter X-Vektor
-    'Min-Max-Transformierter Y-Vektor
-    ' Y-Vektor
-    ' Y-Vektor
-    'Hilfsgroessen OutputCountData
-    'Hilfsgroessen für Einflussanalyse
-    'shared variables
-
-    'ResolveParameters
-
-    ' Lokale Kopie der Felder
-    ' Dieser Wert wird parallel zu den Excel-Variablen geführt
-    ' auxiliary Variables
-    ' Zuordnungstabelle NN-Output zu Data
-
-    'resolve parameters
-
     Private Sub EinflussAnalyse()
         Dim cmd, cmd2 As String
         Dim RetVal As Integer

@@ -8,16 +8,6 @@ Imports System.Windows.Forms
 
 Partial Public Class NNToolNet
 
-
-#Region "PROTOTYPEN"
-#End Region
-
-#Region "TRANSFORMATION"
-#End Region
-
-    'Resultvariablen des besten Versuchs
-
-
 #Region " --- Netz laden(speicher_laden) --------------------------------"
     ''' <summary>
     ''' The order is required. Load_dsc sets m, n, l, mpb, datages, outanz and schrittzus, and the

@@ -4,12 +4,6 @@ Imports System.IO.StreamReader
 
 Partial Public Class NNToolNet
 
-#Region "Variables"
-
-    ' AccessVariables:
-
-#End Region
-
 #Region "Functions"
 
 #Region "NN Error Prediction"
