@@ -554,7 +554,7 @@ falscheingabe:
 
         Else 'Vektorprototypen, ohne hidden-layer (n=0)
             dist = 1.0E+30
-            Dim log_int As Integer = -1
+            Dim nearest As Integer = -1
             For i = 1 To anz_prototypes
                 sum = 0.0
                 For j = 1 To m
@@ -567,16 +567,16 @@ falscheingabe:
                 ' Strict < keeps the earlier prototype when two distances are equal.
                 If (sum < dist) Then
                     dist = sum
-                    log_int = i
+                    nearest = i
                 End If
             Next i
             For j = 1 To l
                 ys(j) = 0.0
             Next j
-            ' With no prototype, log_int stays -1 and this index is out of range, so at least one
+            ' With no prototype, nearest stays -1 and this index is out of range, so at least one
             ' prototype is required. The winning prototype's output node is label + 1, and all
             ' other nodes are 0.
-            i = prototype_label(log_int) + 1
+            i = prototype_label(nearest) + 1
             ys(i) = 1.0
         End If
     End Sub

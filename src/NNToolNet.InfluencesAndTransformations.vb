@@ -495,7 +495,7 @@ Partial Public Class NNToolNet
         Dim anzDifference As Integer
         Dim summeDelayval As Single
 
-        Dim aktDataline, aktColumn, aktDelay As Integer
+        Dim aktDataline, aktRowsBack, aktDelay As Integer
         Dim aktSum, sumjetzt As Double
         Dim resStr As String
         Dim dval1, dval2, transportmean As Single
@@ -575,23 +575,23 @@ Partial Public Class NNToolNet
                     Else
                         sumjetzt = 0
                         sumDelay = 0
-                        aktColumn = 0
+                        aktRowsBack = 0
                         ' This walks back row by row, adding the mean throughput of each adjacent
                         ' row pair until the cumulative flow reaches delayval. It stops at row 1,
                         ' leaving the value empty if the sum was never reached.
-                        Do While sumDelay < aktSum And aktDataline > aktColumn + 1
+                        Do While sumDelay < aktSum And aktDataline > aktRowsBack + 1
                             sumjetzt = sumDelay
-                            dval1 = valt(aktDataline - aktColumn, durchsatzindex)
-                            aktColumn = aktColumn + 1
-                            dval2 = valt(aktDataline - aktColumn, durchsatzindex)
+                            dval1 = valt(aktDataline - aktRowsBack, durchsatzindex)
+                            aktRowsBack = aktRowsBack + 1
+                            dval2 = valt(aktDataline - aktRowsBack, durchsatzindex)
                             transportmean = 0.5 * dval1 + 0.5 * dval2
                             sumDelay = sumjetzt + transportmean
                         Loop
 
                         a(aktDataline, j) = ""
                         If sumDelay >= aktSum Then
-                            p = valt(aktDataline - aktColumn + 1, spaltenptr(j))
-                            q = valt(aktDataline - aktColumn, spaltenptr(j))
+                            p = valt(aktDataline - aktRowsBack + 1, spaltenptr(j))
+                            q = valt(aktDataline - aktRowsBack, spaltenptr(j))
                             ' Of the last two rows this takes the one whose cumulative flow is
                             ' closer to delayval. For example, with throughput 4, 6, 8 at rows t,
                             ' t-1, t-2 and delayval 7, the sums are 5 and then 12. Since |5-7| <
