@@ -204,8 +204,6 @@ Friend Class OnLineApplicationForm
 
     Sub RegisterAusgabe()
         Dim i, zpos, j As Integer
-        Dim colanz As Integer = MNA.InputFileColumnCounts
-        Dim zo As Integer = MNA.InputNetIndex   'Zuordnungsmatrix für Inputs und Outputs
         Dim nc As Integer = MNA.NetCounts
         inpanz = MNA.NetInputCounts(1)
         ' This overwrites the outanz set by OLALoad. SimulationAusgabe later sizes DGV5 from this
