@@ -362,9 +362,7 @@ Friend Class OnLineApplicationForm
     ReadOnly Property PredictedVariable(ByVal i As Integer) As Double
         Get
             With MNA
-                Dim NetIndex As Integer
-                NetIndex = .NetCounts
-                PredictedVariable = .MultiNetOutput(NetIndex, i)
+                PredictedVariable = .MultiNetOutput(.NetCounts, i)
             End With
         End Get
     End Property
@@ -378,18 +376,14 @@ Friend Class OnLineApplicationForm
     ReadOnly Property PredictedVariableParameterIndex(ByVal i As Integer) As Integer
         Get
             With MNA
-                Dim NetIndex As Integer
-                NetIndex = .NetCounts
-                PredictedVariableParameterIndex = .MultiOutzuord(NetIndex, i)
+                PredictedVariableParameterIndex = .MultiOutzuord(.NetCounts, i)
             End With
         End Get
     End Property
     ReadOnly Property PredictedVariableName(ByVal i As Integer) As String
         Get
             With MNA
-                Dim NetIndex As Integer
-                NetIndex = .NetCounts
-                PredictedVariableName = .OutputNames(NetIndex, i)
+                PredictedVariableName = .OutputNames(.NetCounts, i)
             End With
         End Get
     End Property
@@ -407,9 +401,7 @@ Friend Class OnLineApplicationForm
     ReadOnly Property PredCorrVariable(ByVal i As Integer) As Double
         Get
             With MNA
-                Dim NetIndex As Integer
-                NetIndex = .NetCounts
-                PredCorrVariable = CDbl(.MultiNetOutput(NetIndex, i)) + CDbl(.OffSet(i))
+                PredCorrVariable = CDbl(.MultiNetOutput(.NetCounts, i)) + CDbl(.OffSet(i))
             End With
         End Get
     End Property
@@ -456,28 +448,22 @@ Friend Class OnLineApplicationForm
     ''' </summary>
     ReadOnly Property ManipulatedVariableShift(ByVal i As Integer) As Integer
         Get
-            Dim j As Integer
             With MNA
-                j = .StellGroesseZuord(i)
-                ManipulatedVariableShift = .RegisterInpShift(j)
+                ManipulatedVariableShift = .RegisterInpShift(.StellGroesseZuord(i))
             End With
         End Get
     End Property
     ReadOnly Property ManipulatedVariableParameterIndex(ByVal i As Integer) As Integer
         Get
-            Dim j As Integer
             With MNA
-                j = .StellGroesseZuord(i)
-                ManipulatedVariableParameterIndex = .MultiInpzuord(1, j)
+                ManipulatedVariableParameterIndex = .MultiInpzuord(1, .StellGroesseZuord(i))
             End With
         End Get
     End Property
     ReadOnly Property ManipulatedVariableName(ByVal i As Integer) As String
         Get
-            Dim j As Integer
             With MNA
-                j = .StellGroesseZuord(i)
-                ManipulatedVariableName = .InputNames(1, j)
+                ManipulatedVariableName = .InputNames(1, .StellGroesseZuord(i))
             End With
         End Get
     End Property
@@ -545,9 +531,7 @@ Friend Class OnLineApplicationForm
     End Property
     ReadOnly Property ActiveManipulatedVariableFileColumnIndex(ByVal index As Integer) As Integer
         Get
-            Dim i As Integer
-            i = ActiveManipulatedVariableInputIndex(index)
-            ActiveManipulatedVariableFileColumnIndex = MNA.RegisterInpZuord(i)
+            ActiveManipulatedVariableFileColumnIndex = MNA.RegisterInpZuord(ActiveManipulatedVariableInputIndex(index))
         End Get
     End Property
     ReadOnly Property ActiveManipulatedVariableName(ByVal index As Integer) As String
@@ -608,9 +592,7 @@ Friend Class OnLineApplicationForm
     End Property
     ReadOnly Property ActivePredictedVariableFileColumnIndex(ByVal index As Integer) As Integer
         Get
-            Dim i As Integer
-            i = ActivePredictedVariableOutputIndex(index)
-            ActivePredictedVariableFileColumnIndex = MNA.RegisterOutZuord(i)
+            ActivePredictedVariableFileColumnIndex = MNA.RegisterOutZuord(ActivePredictedVariableOutputIndex(index))
         End Get
     End Property
     ReadOnly Property ActivePredictedVariableName(ByVal index As Integer) As String
@@ -871,7 +853,6 @@ Fehler:
 
     Private Sub RegelGroessenAusgabe()
         Dim i, zpos As Integer
-        Dim gew As Double
         Dim anz As Integer = MNA.ZielAnzNum
         With Me.DGV6
             .RowCount = anz
@@ -899,8 +880,7 @@ Fehler:
                 Me.DGV6.Rows(i - 1).Cells(2).Value = Me.ListBox1.Items.Item(zpos)
                 zpos = .SollwertZuord(i)    'Zuordnung Soll
                 If zpos > 0 Then Me.DGV6.Rows(i - 1).Cells(3).Value = .RegisterFileColumnNames(zpos)
-                gew = .ZielFuGew(i)
-                Me.DGV6.Rows(i - 1).Cells(4).Value = gew
+                Me.DGV6.Rows(i - 1).Cells(4).Value = .ZielFuGew(i)
             Next i
             ' Output-Gruppen übertragen
             Me.ComboBox2.Items.Clear()
