@@ -1136,11 +1136,11 @@ Fehler:
         Dim i, x, y, j, zpos, netyp As Integer
         Dim a1 As String
 
-        Dim openFileDialog1 As New SaveFileDialog
-        openFileDialog1.Filter = "NN-Tool Multinetzfiles (*.mna)|*.mna|Alle Dateien (*.*)|*.*"
-        If language = 4 Then openFileDialog1.Filter = "NN-Tool Multinet Files (*.mna)|*.mna|All Files (*.*)|*.*"
-        If openFileDialog1.ShowDialog(Me) = DialogResult.OK Then
-            a1 = openFileDialog1.FileName
+        Dim saveFileDialog1 As New SaveFileDialog
+        saveFileDialog1.Filter = "NN-Tool Multinetzfiles (*.mna)|*.mna|Alle Dateien (*.*)|*.*"
+        If language = 4 Then saveFileDialog1.Filter = "NN-Tool Multinet Files (*.mna)|*.mna|All Files (*.*)|*.*"
+        If saveFileDialog1.ShowDialog(Me) = DialogResult.OK Then
+            a1 = saveFileDialog1.FileName
             With MNA
                 ' By default the output file is named <name>_output.txt, in the folder of the
                 ' saved configuration.
