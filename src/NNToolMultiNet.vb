@@ -691,7 +691,6 @@ inputoutofindex:
     Public Sub MultiNetDerivScale(ByRef xin As String(), ByRef youtges As String(), ByRef eps As Double, ByRef dydx_scale(,) As Double)
         MultiNetDeriv(xin, youtges, eps, dydx_scale)
         Dim i As Integer, k As Integer, inputlength As Integer, outpminmax As Double, deltain As Double
-        Dim xinlocal(MaxVectorLength) As String
         Dim Inputzuord As Integer
         Dim ydxlen As Integer, Clums As Integer
         inputlength = alle_netze(1).InputCount  'inputlength
@@ -897,7 +896,7 @@ inputoutofindex:
     ''' </summary>
     Public ReadOnly Property AllOutputCounts() As Integer
         Get
-            Dim i As Integer, k As Integer, out1 As Integer
+            Dim i As Integer, out1 As Integer
             out1 = 0
             For i = 1 To alle_netze_count
                 If OutputNetzNummer(i) > 0 Then
@@ -1247,7 +1246,7 @@ inputoutofindex:
     ''' </summary>
     Public Sub MultinetInit()
         'MaxVectorLength festlegen
-        Dim i As Integer, Netzn As Integer, VectorLength As Integer, j As Integer
+        Dim i As Integer, VectorLength As Integer, j As Integer
         MaxVectorLength = 0
         For i = 1 To alle_netze_count
             VectorLength = alle_netze(i).InputCount
@@ -1792,7 +1791,7 @@ Nextrecordfehler:
     Public Sub GetInputRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
         Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer, outputzuord As Integer
+        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
 
         errorcode = 0
         On Error GoTo Getinputrecordfehler 'nur o länge von der netze, in der Inputdaten gespeichert sind
@@ -2021,7 +2020,7 @@ registroutofindex:
     Public Sub RegisterGetFirstRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
         Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer, outputzuord As Integer
+        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
         Dim filezeile As Integer, registerindex As Integer
 
         errorcode = 0
@@ -2113,7 +2112,7 @@ GetRegisterrecordfehler:
     Public Sub RegisterGetRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
         Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer, outputzuord As Integer
+        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
         Dim filezeile As Integer, registerindex As Integer
 
         errorcode = 0
@@ -2415,8 +2414,8 @@ Iterationsende:
     ''' </summary>
     Public Sub GetFirstRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
-        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer, outputzuord As Integer
+        Dim i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
+        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
         Dim filezeile As Integer, registerindex As Integer
 
         errorcode = 0
@@ -2500,8 +2499,8 @@ Iterationsende:
     ''' </summary>
     Public Sub GetRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
-        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer, outputzuord As Integer
+        Dim i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
+        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
         Dim Inpzuord As Integer, Netnummer As Integer, Klassennummer As Integer
         Dim filezeile As Integer, registerindex As Integer
         errorcode = 0
