@@ -133,10 +133,7 @@ Friend Class NNToolMultiNet
         End If
     End Sub
     Public Sub change_net(ByRef filename As String)
-        Dim app As String, path As String
         Dim newnet As New NNToolNet
-        path = pathfile(filename)
-        app = appfile(filename)
         newnet.NNLoadF(filename)
         If newnet.NetzGeladen Then
             ' The net at NetNumber is replaced in place and keeps its input sources. If loading
@@ -728,9 +725,8 @@ inputoutofindex:
     ''' Returns the text before the last backslash or slash. Example: "C:\a\net.dsc" gives "C:\a".
     ''' </summary>
     Private Function pathfile(ByRef filen As String) As String
-        Dim anzahl As Integer, pos As Integer, lastpos As Integer
+        Dim pos As Integer, lastpos As Integer
         pos = 1
-        anzahl = 0
         Do While pos > 0
             lastpos = pos
             pos = InStr(pos + 1, Replace(filen, "/", "\"), "\")
@@ -743,9 +739,8 @@ inputoutofindex:
     ''' "net". With no dot after the name the result is "".
     ''' </summary>
     Private Function appfile(ByRef filen As String) As String
-        Dim anzahl As Integer, laenge As Integer, pos As Integer, lastpos As Integer
+        Dim laenge As Integer, pos As Integer, lastpos As Integer
         pos = 1
-        anzahl = 0
         Do While pos > 0
             lastpos = pos
             pos = InStr(pos + 1, Replace(filen, "/", "\"), "\")
@@ -762,9 +757,8 @@ inputoutofindex:
     ''' gives "net.dsc".
     ''' </summary>
     Private Function AppFileExtension(ByRef filen As String) As String
-        Dim anzahl As Integer, laenge As Integer, pos As Integer, lastpos As Integer
+        Dim laenge As Integer, pos As Integer, lastpos As Integer
         pos = 1
-        anzahl = 0
         Do While pos > 0
             lastpos = pos
             pos = InStr(pos + 1, filen, "\")
@@ -1313,7 +1307,6 @@ inputoutofindex:
         Dim ResultIndex As Integer
 
         Dim conn As String
-        Dim clvalue As String
         Dim clvaluedat As String
         Dim versuchsval As Double
 
@@ -1331,7 +1324,7 @@ inputoutofindex:
 
 
 
-            Dim netcount As Integer, MNinputnet As Integer, MNinputsparaanz As Integer
+            Dim netcount As Integer, MNinputnet As Integer
             Dim netparamcount As Integer, Netinputcount As Integer, Netoutputcount As Integer, Netoutputanz As Integer
             Dim MNinputcount As Integer, MNinputlen As Integer, Netzn As Integer, Param As Integer
             Dim ParamOffset As Integer
@@ -1362,7 +1355,6 @@ inputoutofindex:
             ReDim outputvector(Netoutputcount)
             ReDim mn_zuord_netzn(Netoutputcount)
             ReDim yeach(alle_outputs_anz)
-            MNinputsparaanz = Netinputcount
             Netoutputanz = Netoutputcount
             netparamcount = MultiParamsges(netcount)
             klasse_anz = MultiClges(netcount)
@@ -1595,7 +1587,6 @@ inputoutofindex:
                     End If
                     If MNPrognose_Error = 1 Then
                         ' prüfung der abweichung vom soll wert
-                        clvalue = ""
                         'prüfung auf gültigkeit des records
 
                         For kanzahl = 1 To Netoutputcount
@@ -2306,7 +2297,7 @@ Getrecordfehler:
         ReDim XCont(StellAnzNum)
         'StellAnzNum Anzahl der Veränderlichen
         'Abfangen out of range input variable
-        Dim ZFdash As Double, ZFStart As Double, DeltaZ As Double, sigmaz As Double, sigmex As Double, sigmamu As Double, magnom As Double
+        Dim ZFdash As Double, ZFStart As Double, sigmaz As Double, sigmex As Double, sigmamu As Double, magnom As Double
 
 
         Dim Znaq As Double, Zx As Double, Zgrad As Double, ZFDiff As Double, ZFDiffmy As Double
@@ -2316,7 +2307,6 @@ Getrecordfehler:
         Dim tmpwert As Double, XInp As Double   'Variablendefinition
 
         'Generation of initial point
-        DeltaZ = 1
         Zx = 1   'Starting interval
         counter = 0
         For i = 1 To StellAnzNum              'Schleife alle eingangsparameter durchgehen
@@ -2643,11 +2633,10 @@ Iterationsende:
         'Implementierung parameter für offsetalpha
 
         Dim Value As String, ZeilenIndex As Integer, SpaltenIndex As Integer
-        Dim InputAnz As Integer, BerechnungsanzNum As Integer, Nummer As Integer, OutputAnz As Integer, InputNummer As Integer, OutputNummer As Integer
+        Dim InputAnz As Integer, Nummer As Integer, OutputAnz As Integer, InputNummer As Integer, OutputNummer As Integer
         Dim DeltaY As Double
         Dim xcomp(), yout() As String 'xcomp Größe = multinet_input count
         InputAnz = NetInputCounts(InputNetIndex)
-        BerechnungsanzNum = 1 'hier vereinfachung durch Herausnehmen des Registerdownshift
         OutputAnz = NetOutputCounts(NetCounts)
         ReDim xcomp(InputAnz)
         ReDim yout(AllOutputCounts)
@@ -2775,10 +2764,7 @@ Iterationsende:
     End Sub
     Public Sub change_UserModule(ByRef filename As String)
         'aktuelles UserModule neu laden
-        Dim app As String, path As String
         Dim newuserm As New NNUserModule
-        path = pathfile(filename)
-        app = appfile(filename)
         newuserm.load(filename)
         If newuserm.UserModuleGeladen Then
             alle_netze(NetNumber) = Nothing
