@@ -642,7 +642,7 @@ inputoutofindex:
         ' Forward-difference sensitivities dydx(output, input) of the whole chain. dydx must be
         ' sized at least (AllOutputCounts, input count of net 1). Inputs that net 1 treats as
         ' classes (NNClnum <> 0) keep 0 in their column.
-        Dim i As Integer, k As Integer, inputlength As Integer, ytmpn As Double
+        Dim i As Integer, k As Integer, inputlength As Integer, xtmpn As Double
         Dim zaehler As Double, nenner As Double, aktrate As Double
         Dim Inputzuord As Integer
         Dim ydxlen As Integer
@@ -663,17 +663,17 @@ inputoutofindex:
             If alle_netze(1).NNClnum(Inputzuord) = 0 Then
                 ' The step is eps times that input's training range. Example: eps 0.01 with range
                 ' 0..200 gives a step of 2, so x = 50 is evaluated again at 52.
-                ytmpn = xin(k) + eps * (alle_netze(1).NNMax(Inputzuord) - alle_netze(1).NNMin(Inputzuord)) 'variation in xselected
-                xinlocal(k) = ytmpn
+                xtmpn = xin(k) + eps * (alle_netze(1).NNMax(Inputzuord) - alle_netze(1).NNMin(Inputzuord)) 'variation in xselected
+                xinlocal(k) = xtmpn
                 MultiNetFunction(xinlocal, youtgesder)
                 For i = 1 To ydxlen
                     If IsNumeric(youtgesder(i)) Then
-                        zaehler = ytmpn - CDbl(xin(k))
-                        nenner = CDbl(youtgesder(i)) - CDbl(youtges(i))
+                        nenner = xtmpn - CDbl(xin(k))
+                        zaehler = CDbl(youtgesder(i)) - CDbl(youtges(i))
                         ' Rate = change in output / change in input. Continuing the example, an
                         ' output going from 10 to 12 gives 1. Outputs that are not numeric after
                         ' the step keep 0.
-                        aktrate = nenner / zaehler
+                        aktrate = zaehler / nenner
                         dydx(i, k) = aktrate
                     End If
                 Next i
