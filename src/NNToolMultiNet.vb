@@ -2889,8 +2889,8 @@ NNCSREgSeterror:
         Dim i As Integer
         ReDim xinp(inpanz)
         ReDim YRegel(outanz)
-        Dim zielanz As Integer, zaehler As Double, gutenische As Double
-        Controller(Stellvalue, zaehler, gutenische, zielanz)
+        Dim itera As Integer, ZF As Double, ZFNorm As Double
+        Controller(Stellvalue, ZF, ZFNorm, itera)
         For i = 1 To inpanz
             xinp(i) = MultiNetInput(i)
         Next
@@ -2900,14 +2900,14 @@ NNCSREgSeterror:
             xinp(stellgr) = Me.StellGr(i)
         Next
         MultiNetFunction(xinp, YRegel)
-        Iterationsschritte = zielanz
+        Iterationsschritte = itera
         ' ZF is a weighted sum of squared range-normalised deviations, so with one target of
         ' weight 1 this is the deviation in percent of the range. Example: ZF 0.0004 gives 2.
-        Restabw = 100 * Math.Sqrt(zaehler)
-        If gutenische <> 0 Then
+        Restabw = 100 * Math.Sqrt(ZF)
+        If ZFNorm <> 0 Then
             ' The factor is the starting cost divided by the end cost. Example: ZFNorm 0.25 gives
             ' 4. When ZFNorm is 0 the previous Reduktionsfaktor is kept.
-            Reduktionsfaktor = 1 / gutenische
+            Reduktionsfaktor = 1 / ZFNorm
         End If
     End Sub
 
