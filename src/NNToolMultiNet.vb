@@ -689,14 +689,14 @@ inputoutofindex:
         MultiNetDeriv(xin, youtges, eps, dydx_scale)
         Dim i As Integer, k As Integer, inputlength As Integer, outpminmax As Double, deltain As Double
         Dim Inputzuord As Integer
-        Dim ydxlen As Integer, Clums As Integer
+        Dim ydxlen As Integer, Clnum As Integer
         inputlength = alle_netze(1).InputCount  'inputlength
         ydxlen = AllOutputCounts 'MultiNetOutputCount
 
         For k = 1 To inputlength
             Inputzuord = alle_netze(1).NNInpzuord(k)
-            Clums = alle_netze(1).NNClnum(Inputzuord)
-            If Clums = 0 Then
+            Clnum = alle_netze(1).NNClnum(Inputzuord)
+            If Clnum = 0 Then
                 deltain = alle_netze(1).NNMax(Inputzuord) - alle_netze(1).NNMin(Inputzuord)
 
                 For i = 1 To ydxlen
@@ -1084,9 +1084,9 @@ inputoutofindex:
     ''' </summary>
     Public ReadOnly Property MultiNetOutput(ByVal i As Integer, ByVal j As Integer) As String
         Get
-            Dim outputcount As Integer, k As Integer, outputnames As String, outputs As Integer
+            Dim outputcount As Integer, k As Integer, outputwert As String, outputs As Integer
             outputs = 0
-            outputnames = ""
+            outputwert = ""
             For k = 1 To i - 1
                 If OutputNetzNummer(k) > 0 Then
                     outputcount = alle_netze(k).OutputCount
@@ -1094,9 +1094,9 @@ inputoutofindex:
                 End If
             Next
             For k = 1 To j
-                outputnames = youtputvector(outputs + j)
+                outputwert = youtputvector(outputs + j)
             Next
-            MultiNetOutput = outputnames
+            MultiNetOutput = outputwert
         End Get
     End Property
     Public ReadOnly Property MultiNetTargetOutput(ByVal j As Integer) As String
@@ -1326,10 +1326,10 @@ inputoutofindex:
 
             Dim netcount As Integer, MNinputnet As Integer
             Dim netparamcount As Integer, Netinputcount As Integer, Netoutputcount As Integer, Netoutputanz As Integer
-            Dim MNinputcount As Integer, MNinputlen As Integer, Netzn As Integer, Param As Integer
+            Dim MNinputcount As Integer, MNinputlen As Integer, Spaltentyp As Integer, Param As Integer
             Dim ParamOffset As Integer
             Dim alle_outputs_anz As Integer, klasse_anz As Integer
-            Dim mn_zuord_klassenanz As Integer(), mn_zuord_spaltentyp As Integer(), mn_zuord_netzn As Integer()
+            Dim mn_zuord_outparam As Integer(), mn_zuord_spaltentyp As Integer(), mn_zuord_netzn As Integer()
             Dim clnames As String(), xinput As String(), youtput As String(), yeach As String()
             Dim mn_parametername As String(), mn_parametermin As Double(), mn_parametermax As Double()
             Dim mn_parameter_cl As Integer(), mn_parameter_param As Integer()
@@ -1359,7 +1359,7 @@ inputoutofindex:
             netparamcount = MultiParamsges(netcount)
             klasse_anz = MultiClges(netcount)
 
-            ReDim mn_zuord_klassenanz(Netoutputanz)
+            ReDim mn_zuord_outparam(Netoutputanz)
             ReDim clnames(klasse_anz)
             ReDim mn_parameter_cl(netparamcount)
             ReDim mn_parameter_param(netparamcount)
@@ -1372,19 +1372,19 @@ inputoutofindex:
             ' output n. If two columns have the same type, the later one wins.
             For Param = 1 To MNinputcount 'Spaltentyp analysieren, Netzuordnung ermitteln
 
-                Netzn = InputFileColumnTyp(Param)
-                If Netzn > 0 Then
-                    mn_zuord_spaltentyp(Netzn) = Param
+                Spaltentyp = InputFileColumnTyp(Param)
+                If Spaltentyp > 0 Then
+                    mn_zuord_spaltentyp(Spaltentyp) = Param
                 End If
-                If Netzn < 0 Then
-                    mn_zuord_netzn(-Netzn) = Param
+                If Spaltentyp < 0 Then
+                    mn_zuord_netzn(-Spaltentyp) = Param
                 End If
             Next
             For Param = 1 To Netoutputcount
                 netspalte = mn_zuord_netzn(Param)
                 inzuord = MultiOutzuord(netcount, Param)
                 clnum = MultiClnum(netcount, inzuord)
-                mn_zuord_klassenanz(Param) = inzuord
+                mn_zuord_outparam(Param) = inzuord
                 mn_parameter_cl(inzuord) = clnum
             Next
             'clnames
@@ -1393,7 +1393,7 @@ inputoutofindex:
             Next
             'für normale (alternierende) Outputs geht es anders
             For Param = 1 To Netoutputanz
-                mn_zuord_klassenanz(Param) = MultiOutzuord(netcount, Param)
+                mn_zuord_outparam(Param) = MultiOutzuord(netcount, Param)
             Next
 
             'Parameter bestimmen
@@ -1595,7 +1595,7 @@ inputoutofindex:
                             If clvaluedat <> "" Then
                                 outcountges(kanzahl) = outcountges(kanzahl) + 1
                                 outcount(kanzahl) = outcount(kanzahl) + 1
-                                inzuord = mn_zuord_klassenanz(kanzahl)
+                                inzuord = mn_zuord_outparam(kanzahl)
                                 clnum = mn_parameter_cl(inzuord)
                                 If clnum = 0 Then
                                     results(outcount(kanzahl), 2 * kanzahl - 1) = records(recindex, netspalte)
@@ -1649,7 +1649,7 @@ inputoutofindex:
 
 
                 For kanzahl = 1 To Netoutputcount
-                    inzuord = mn_zuord_klassenanz(kanzahl)
+                    inzuord = mn_zuord_outparam(kanzahl)
                     clnum = mn_parameter_cl(inzuord)
                     If clnum > 0 Then
                         'Klassenausgang
@@ -1666,7 +1666,7 @@ inputoutofindex:
                 counter = 0
                 For kanzahl = 1 To Netoutputcount
                     RelErr(kanzahl) = 0
-                    inzuord = mn_zuord_klassenanz(kanzahl)
+                    inzuord = mn_zuord_outparam(kanzahl)
                     clnum = mn_parameter_cl(inzuord)
                     If clnum = 0 Then
                         'numerischer Ausgang
@@ -1684,7 +1684,7 @@ inputoutofindex:
                         ' AbsErr is the mean absolute error. RelErr is that error in percent of
                         ' the output's training range. Example: mean 2 with range 0..50 gives 4.
                         AbsErr(kanzahl) = RelErr(kanzahl) / outcount(kanzahl)
-                        RelErr(kanzahl) = 100 * AbsErr(kanzahl) / (mn_parametermax(mn_zuord_klassenanz(kanzahl)) - mn_parametermin(mn_zuord_klassenanz(kanzahl)))
+                        RelErr(kanzahl) = 100 * AbsErr(kanzahl) / (mn_parametermax(mn_zuord_outparam(kanzahl)) - mn_parametermin(mn_zuord_outparam(kanzahl)))
                         High = RelErr(kanzahl)
 
                         ' Quality 1 or 2 is given when the coefficient from ausgleichsgerade
@@ -2491,7 +2491,7 @@ Iterationsende:
         Dim conn As String
         Dim i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
         Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
-        Dim Inpzuord As Integer, Netnummer As Integer, Klassennummer As Integer
+        Dim Inpzuord As Integer, Parameterzuord As Integer, Klassennummer As Integer
         Dim filezeile As Integer, registerindex As Integer
         errorcode = 0
         MNErrorcode = 0
@@ -2539,20 +2539,20 @@ Iterationsende:
             ' must have the same column order as the input file. A positive type is a net input
             ' number, a negative type is an output number, and 0 means the column is unused.
             Parameterindex = MNInputFileSpaltentyp(registerindex)
-            Netnummer = 0 'Netzwerktyp bestimmen (wenn Steller ungleich 1, bei Hop Aufbau 0) 2.3 87
+            Parameterzuord = 0 'Netzwerktyp bestimmen (wenn Steller ungleich 1, bei Hop Aufbau 0) 2.3 87
             If Parameterindex > 0 Then
-                Netnummer = MultiInpzuord(1, Parameterindex)
+                Parameterzuord = MultiInpzuord(1, Parameterindex)
                 'Inputparameter überprüfen
             End If
 
             If Parameterindex < 0 Then
-                Netnummer = MultiOutzuord(alle_netze_count, -Parameterindex)
+                Parameterzuord = MultiOutzuord(alle_netze_count, -Parameterindex)
             End If
 
 
             ' A value is accepted if it is numeric, if its column is unused, or if it is non-empty
             ' for a class input. Anything else is rejected.
-            If IsNumeric(Record(registerindex)) Or (MNInputFileSpaltentyp(registerindex) = 0) Or (MultiClnum(1, Netnummer) > 0 And Record(registerindex) <> "") Then
+            If IsNumeric(Record(registerindex)) Or (MNInputFileSpaltentyp(registerindex) = 0) Or (MultiClnum(1, Parameterzuord) > 0 And Record(registerindex) <> "") Then
                 Reg(1, registerindex) = Record(registerindex) '2.3 91 aufbau extension files
             Else
                 ' A rejected value leaves row 1 holding the previous record's value, because the
@@ -2929,11 +2929,11 @@ NNCSREgSeterror:
     ''' </summary>
     ReadOnly Property PrognoseGr(ByVal i As Integer) As String
         Get
-            Dim netall As Integer, outputindex As Integer, neti As Integer
+            Dim clnum As Integer, outputindex As Integer, neti As Integer
             neti = NetCounts
             outputindex = MultiOutzuord(neti, i)
-            netall = MultiClnum(neti, outputindex)
-            If netall = 0 Then
+            clnum = MultiClnum(neti, outputindex)
+            If clnum = 0 Then
                 PrognoseGr = CDbl(MultiNetOutput(neti, i)) + CDbl(OffSet(i))
             Else
                 PrognoseGr = MultiNetOutput(neti, i)
