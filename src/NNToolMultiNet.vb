@@ -1297,13 +1297,13 @@ inputoutofindex:
 
         Dim filezeile As Integer
         Dim filesplit As Integer
-        Dim filenverz As Integer
+        Dim spaltenbreite As Integer
         Dim filehead As Integer
         Dim recindex As Integer
         Dim versucherfolg As Integer
         Dim recordindex As Integer
         Dim netrecord As String
-        Dim filespaltenanz As Integer
+        Dim zeilenlaenge As Integer
         Dim ResultIndex As Integer
 
         Dim conn As String
@@ -1442,7 +1442,7 @@ inputoutofindex:
                 recindex = recindex + 1
                 netrecord = LineInput(10) 'Einlesen der record parameter
 
-                filespaltenanz = Len(netrecord) 'Einlesen vorbereiten
+                zeilenlaenge = Len(netrecord) 'Einlesen vorbereiten
                 ' Splits at ';'. The first field needs at least one ';' on the line. If a line has
                 ' fewer fields than columns, the later columns stay empty. If it has more, the
                 ' extra text stays in the last column.
@@ -1451,17 +1451,17 @@ inputoutofindex:
                 records(recindex, 1) = conn
                 For Param = 2 To MNinputcount - 1
                     filesplit = InStr(ResultIndex + 1, netrecord, ";")
-                    filenverz = filesplit - ResultIndex - 1
-                    If filenverz >= 0 Then
-                        conn = Mid(netrecord, ResultIndex + 1, filenverz) 'parameter-wert bestimmen
+                    spaltenbreite = filesplit - ResultIndex - 1
+                    If spaltenbreite >= 0 Then
+                        conn = Mid(netrecord, ResultIndex + 1, spaltenbreite) 'parameter-wert bestimmen
                         records(recindex, Param) = conn
                         ResultIndex = filesplit 'Pointer updaten
                     End If
                 Next
 
-                If filenverz >= 0 Then
-                    filenverz = filespaltenanz - ResultIndex 'letzten Wert bestimmen
-                    conn = Right(netrecord, filenverz) 'parameter-wert bestimmen
+                If spaltenbreite >= 0 Then
+                    spaltenbreite = zeilenlaenge - ResultIndex 'letzten Wert bestimmen
+                    conn = Right(netrecord, spaltenbreite) 'parameter-wert bestimmen
                     records(recindex, MNinputcount) = conn
                 End If
             Next
@@ -1726,8 +1726,8 @@ inputoutofindex:
     ''' error, including reaching the end of the file, sets errorcode to 1 and closes the channel.
     ''' </summary>
     Public Sub GetNextInputRecord(ByRef errorcode As Integer) 'liest weitere Records nach GetInputRecord ein
-        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer
+        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, zeilenlaenge As Integer
+        Dim filesplit As Integer, spaltenbreite As Integer
         Dim conn As String, inputs As Integer, outputs As Integer
 
         On Error GoTo Nextrecordfehler 'inputs sind (nach füllen des array unterschiedlich)
@@ -1736,24 +1736,24 @@ inputoutofindex:
         outputs = NetOutputCounts(NetCounts)
         errorcode = 0
         netrecord = LineInput(143)
-        filespaltenanz = Len(netrecord) 'Einlesen vorbereiten
+        zeilenlaenge = Len(netrecord) 'Einlesen vorbereiten
         ResultIndex = InStr(1, netrecord, ";") 'semikolon finden 1.67 35
         conn = Left(netrecord, ResultIndex - 1) 'parameter-wert bestimmen
         Record(1) = conn
 
         For filespalte = 2 To InputFileColumnCounts - 1
             filesplit = InStr(ResultIndex + 1, netrecord, ";")
-            filenverz = filesplit - ResultIndex - 1
-            If filenverz >= 0 Then
-                conn = Mid(netrecord, ResultIndex + 1, filenverz) 'parameter-wert bestimmen
+            spaltenbreite = filesplit - ResultIndex - 1
+            If spaltenbreite >= 0 Then
+                conn = Mid(netrecord, ResultIndex + 1, spaltenbreite) 'parameter-wert bestimmen
                 Record(filespalte) = conn
                 ResultIndex = filesplit 'Pointer updaten
             End If
         Next
         'and letzten Wert bestimmen
-        If filenverz >= 0 Then
-            filenverz = filespaltenanz - ResultIndex 'letzten Wert bestimmen
-            conn = Right(netrecord, filenverz) 'parameter-wert bestimmen
+        If spaltenbreite >= 0 Then
+            spaltenbreite = zeilenlaenge - ResultIndex 'letzten Wert bestimmen
+            conn = Right(netrecord, spaltenbreite) 'parameter-wert bestimmen
             Record(InputFileColumnCounts) = conn
         End If
         'Record auslesen
@@ -1781,8 +1781,8 @@ Nextrecordfehler:
     ''' </summary>
     Public Sub GetInputRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
-        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
+        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, zeilenlaenge As Integer
+        Dim filesplit As Integer, spaltenbreite As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
 
         errorcode = 0
         On Error GoTo Getinputrecordfehler 'nur o länge von der netze, in der Inputdaten gespeichert sind
@@ -1814,24 +1814,24 @@ Nextrecordfehler:
         Next
 
         netrecord = LineInput(143)
-        filespaltenanz = Len(netrecord) 'Einlesen vorbereiten
+        zeilenlaenge = Len(netrecord) 'Einlesen vorbereiten
         ResultIndex = InStr(1, netrecord, ";") 'semikolon finden 1.67 35
         conn = Left(netrecord, ResultIndex - 1) 'parameter-wert bestimmen
         Record(1) = conn
 
         For filespalte = 2 To InputFileColumnCounts - 1
             filesplit = InStr(ResultIndex + 1, netrecord, ";")
-            filenverz = filesplit - ResultIndex - 1
-            If filenverz >= 0 Then
-                conn = Mid(netrecord, ResultIndex + 1, filenverz) 'parameter-wert bestimmen
+            spaltenbreite = filesplit - ResultIndex - 1
+            If spaltenbreite >= 0 Then
+                conn = Mid(netrecord, ResultIndex + 1, spaltenbreite) 'parameter-wert bestimmen
                 Record(filespalte) = conn
                 ResultIndex = filesplit 'Pointer updaten
             End If
         Next
         'and letzten Wert bestimmen
-        If filenverz >= 0 Then
-            filenverz = filespaltenanz - ResultIndex 'letzten Wert bestimmen
-            conn = Right(netrecord, filenverz) 'parameter-wert bestimmen
+        If spaltenbreite >= 0 Then
+            spaltenbreite = zeilenlaenge - ResultIndex 'letzten Wert bestimmen
+            conn = Right(netrecord, spaltenbreite) 'parameter-wert bestimmen
             Record(InputFileColumnCounts) = conn
         End If
         'Record auslesen
@@ -2010,8 +2010,8 @@ registroutofindex:
     ''' </summary>
     Public Sub RegisterGetFirstRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
-        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
+        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, zeilenlaenge As Integer
+        Dim filesplit As Integer, spaltenbreite As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
         Dim filezeile As Integer, registerindex As Integer
 
         errorcode = 0
@@ -2043,24 +2043,24 @@ registroutofindex:
 
         netrecord = LineInput(143)
         FileClose(143)
-        filespaltenanz = Len(netrecord) 'Einlesen vorbereiten
+        zeilenlaenge = Len(netrecord) 'Einlesen vorbereiten
         ResultIndex = InStr(1, netrecord, ";") 'semikolon finden 1.67 35
         conn = Left(netrecord, ResultIndex - 1) 'parameter-wert bestimmen
         Record(1) = conn
 
         For filespalte = 2 To RegisterFileColumnCounts - 1
             filesplit = InStr(ResultIndex + 1, netrecord, ";")
-            filenverz = filesplit - ResultIndex - 1
-            If filenverz >= 0 Then
-                conn = Mid(netrecord, ResultIndex + 1, filenverz) 'parameter-wert bestimmen
+            spaltenbreite = filesplit - ResultIndex - 1
+            If spaltenbreite >= 0 Then
+                conn = Mid(netrecord, ResultIndex + 1, spaltenbreite) 'parameter-wert bestimmen
                 Record(filespalte) = conn
                 ResultIndex = filesplit 'Pointer updaten
             End If
         Next
         'and letzten Wert bestimmen
-        If filenverz >= 0 Then
-            filenverz = filespaltenanz - ResultIndex 'letzten Wert bestimmen
-            conn = Right(netrecord, filenverz) 'parameter-wert bestimmen
+        If spaltenbreite >= 0 Then
+            spaltenbreite = zeilenlaenge - ResultIndex 'letzten Wert bestimmen
+            conn = Right(netrecord, spaltenbreite) 'parameter-wert bestimmen
             Record(RegisterFileColumnCounts) = conn
         End If
         'Record auslesen
@@ -2102,8 +2102,8 @@ GetRegisterrecordfehler:
     ''' </summary>
     Public Sub RegisterGetRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
-        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
+        Dim netrecord As String, i As Integer, ResultIndex As Integer, filespalte As Integer, zeilenlaenge As Integer
+        Dim filesplit As Integer, spaltenbreite As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
         Dim filezeile As Integer, registerindex As Integer
 
         errorcode = 0
@@ -2126,24 +2126,24 @@ GetRegisterrecordfehler:
 
         netrecord = LineInput(143)
         FileClose(143)
-        filespaltenanz = Len(netrecord) 'Einlesen vorbereiten
+        zeilenlaenge = Len(netrecord) 'Einlesen vorbereiten
         ResultIndex = InStr(1, netrecord, ";") 'semikolon finden 1.67 35
         conn = Left(netrecord, ResultIndex - 1) 'parameter-wert bestimmen
         Record(1) = conn
 
         For filespalte = 2 To RegisterFileColumnCounts - 1
             filesplit = InStr(ResultIndex + 1, netrecord, ";")
-            filenverz = filesplit - ResultIndex - 1
-            If filenverz >= 0 Then
-                conn = Mid(netrecord, ResultIndex + 1, filenverz) 'parameter-wert bestimmen
+            spaltenbreite = filesplit - ResultIndex - 1
+            If spaltenbreite >= 0 Then
+                conn = Mid(netrecord, ResultIndex + 1, spaltenbreite) 'parameter-wert bestimmen
                 Record(filespalte) = conn
                 ResultIndex = filesplit 'Pointer updaten
             End If
         Next
         'and letzten Wert bestimmen
-        If filenverz >= 0 Then
-            filenverz = filespaltenanz - ResultIndex 'letzten Wert bestimmen
-            conn = Right(netrecord, filenverz) 'parameter-wert bestimmen
+        If spaltenbreite >= 0 Then
+            spaltenbreite = zeilenlaenge - ResultIndex 'letzten Wert bestimmen
+            conn = Right(netrecord, spaltenbreite) 'parameter-wert bestimmen
             Record(RegisterFileColumnCounts) = conn
         End If
         'Record auslesen
@@ -2404,8 +2404,8 @@ Iterationsende:
     ''' </summary>
     Public Sub GetFirstRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
-        Dim i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
+        Dim i As Integer, ResultIndex As Integer, filespalte As Integer, zeilenlaenge As Integer
+        Dim filesplit As Integer, spaltenbreite As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
         Dim filezeile As Integer, registerindex As Integer
 
         errorcode = 0
@@ -2433,24 +2433,24 @@ Iterationsende:
 
         ReDim Record(RegisterFileColumnCounts)
 
-        filespaltenanz = Len(linestring) 'Einlesen vorbereiten
+        zeilenlaenge = Len(linestring) 'Einlesen vorbereiten
         ResultIndex = InStr(1, linestring, ";") 'semikolon finden 1.67 35
         conn = Left(linestring, ResultIndex - 1) 'parameter-wert bestimmen 2.1 28
         Record(1) = conn
 
         For filespalte = 2 To RegisterFileColumnCounts - 1
             filesplit = InStr(ResultIndex + 1, linestring, ";")
-            filenverz = filesplit - ResultIndex - 1
-            If filenverz >= 0 Then
-                conn = Mid(linestring, ResultIndex + 1, filenverz) 'parameter-wert bestimmen
+            spaltenbreite = filesplit - ResultIndex - 1
+            If spaltenbreite >= 0 Then
+                conn = Mid(linestring, ResultIndex + 1, spaltenbreite) 'parameter-wert bestimmen
                 Record(filespalte) = conn
                 ResultIndex = filesplit 'Pointer updaten
             End If
         Next
         'and letzten Wert bestimmen
-        If filenverz >= 0 Then
-            filenverz = filespaltenanz - ResultIndex 'letzten Wert bestimmen
-            conn = Right(linestring, filenverz) 'parameter-wert bestimmen
+        If spaltenbreite >= 0 Then
+            spaltenbreite = zeilenlaenge - ResultIndex 'letzten Wert bestimmen
+            conn = Right(linestring, spaltenbreite) 'parameter-wert bestimmen
             Record(RegisterFileColumnCounts) = conn
         End If
         'Record auslesen
@@ -2489,8 +2489,8 @@ Iterationsende:
     ''' </summary>
     Public Sub GetRecord(ByRef errorcode As Integer) 'liest Records aus File aus und baut multinet input auf
         Dim conn As String
-        Dim i As Integer, ResultIndex As Integer, filespalte As Integer, filespaltenanz As Integer
-        Dim filesplit As Integer, filenverz As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
+        Dim i As Integer, ResultIndex As Integer, filespalte As Integer, zeilenlaenge As Integer
+        Dim filesplit As Integer, spaltenbreite As Integer, inputs As Integer, outputs As Integer, filezuord As Integer
         Dim Inpzuord As Integer, Parameterzuord As Integer, Klassennummer As Integer
         Dim filezeile As Integer, registerindex As Integer
         errorcode = 0
@@ -2504,24 +2504,24 @@ Iterationsende:
             If filezuord < MinInputShift Then MinInputShift = filezuord
         Next
         ReDim Record(RegisterFileColumnCounts)
-        filespaltenanz = Len(linestring) 'Einlesen vorbereiten
+        zeilenlaenge = Len(linestring) 'Einlesen vorbereiten
         ResultIndex = InStr(1, linestring, ";") 'semikolon finden 1.67 35
         conn = Left(linestring, ResultIndex - 1) 'parameter-wert bestimmen 2.1 28
         Record(1) = conn
 
         For filespalte = 2 To RegisterFileColumnCounts - 1
             filesplit = InStr(ResultIndex + 1, linestring, ";")
-            filenverz = filesplit - ResultIndex - 1
-            If filenverz >= 0 Then
-                conn = Mid(linestring, ResultIndex + 1, filenverz) 'parameter-wert bestimmen
+            spaltenbreite = filesplit - ResultIndex - 1
+            If spaltenbreite >= 0 Then
+                conn = Mid(linestring, ResultIndex + 1, spaltenbreite) 'parameter-wert bestimmen
                 Record(filespalte) = conn
                 ResultIndex = filesplit 'Pointer updaten
             End If
         Next
         'and letzten Wert bestimmen
-        If filenverz >= 0 Then
-            filenverz = filespaltenanz - ResultIndex 'letzten Wert bestimmen
-            conn = Right(linestring, filenverz) 'parameter-wert bestimmen
+        If spaltenbreite >= 0 Then
+            spaltenbreite = zeilenlaenge - ResultIndex 'letzten Wert bestimmen
+            conn = Right(linestring, spaltenbreite) 'parameter-wert bestimmen
             Record(RegisterFileColumnCounts) = conn
         End If
         'Record auslesen
