@@ -643,7 +643,7 @@ inputoutofindex:
         ' sized at least (AllOutputCounts, input count of net 1). Inputs that net 1 treats as
         ' classes (NNClnum <> 0) keep 0 in their column.
         Dim i As Integer, k As Integer, inputlength As Integer, xtmpn As Double
-        Dim zaehler As Double, nenner As Double, aktrate As Double
+        Dim zaehler As Double, nenner As Double
         Dim Inputzuord As Integer
         Dim ydxlen As Integer
         inputlength = alle_netze(1).InputCount  'inputlength
@@ -673,8 +673,7 @@ inputoutofindex:
                         ' Rate = change in output / change in input. Continuing the example, an
                         ' output going from 10 to 12 gives 1. Outputs that are not numeric after
                         ' the step keep 0.
-                        aktrate = zaehler / nenner
-                        dydx(i, k) = aktrate
+                        dydx(i, k) = zaehler / nenner
                     End If
                 Next i
             End If
