@@ -143,7 +143,7 @@ Partial Module ExcelCommunicationModule
                             End If
                         Next j
                     Else
-                        .Cells(p, 3).Value = CStr("Class")
+                        .Cells(p, 3).Value = "Class"
                         .Cells(p, 4).Value = CStr(Net1.NNClnum(q))
                         .Cells(p, 5).Value = Net1.ClassNames(Net1.ClassMaxIndex(q))
                         .Cells(p, 6).Value = CStr(Net1.ClassCount(Net1.ClassMaxIndex(q)))
