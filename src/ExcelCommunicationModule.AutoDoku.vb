@@ -15,13 +15,13 @@ Partial Module ExcelCommunicationModule
         Dim q, p, i, j, k As Integer
         Dim errch As Boolean
         Dim ImageBmp As System.Drawing.Bitmap
-        Dim Text, CSVDateiname As String
+        Dim Text, DokuDateiname As String
         Dim NNRowIndex As Integer
         Dim oXL As Object
         Dim oWB As Object
         Dim X_Min, X_Max, LogMin, LogMax, A_faktor As Double
-        Dim NNClassCount As Integer
-        Dim Maximum As Integer
+        Dim HiddenCount As Integer
+        Dim ParamIndex As Integer
         Dim n1 As Integer
         Dim Index As Integer
 
@@ -339,37 +339,37 @@ Partial Module ExcelCommunicationModule
                     ' TrafoType, NNMin, NNMax and the other parameter arrays are indexed by
                     ' parameter, not by input node. So the node is first mapped through
                     ' InputNodeInput and then InputParentIndex.
-                    Maximum = Net1.InputParentIndex(Index)
+                    ParamIndex = Net1.InputParentIndex(Index)
                     .Cells(p, 1).Value = "' " & CStr(q)
                     .Cells(p, 2).Value = Net1.InputNodeNames(q)
-                    .Cells(p, 3).Value = Net1.TrafoType(Maximum)
+                    .Cells(p, 3).Value = Net1.TrafoType(ParamIndex)
                     X_Min = 0.0
                     X_Max = 0.0
-                    If Net1.TrafoType(Maximum) = "Lin" Then
+                    If Net1.TrafoType(ParamIndex) = "Lin" Then
                         X_Min = 0.1 'Min
                         X_Max = 0.8 'Max
-                        If Net1.NNClnum(Maximum) = 0 Then
+                        If Net1.NNClnum(ParamIndex) = 0 Then
                             ' Read as P0 + P1·x, this maps NNMin to 0.1 and NNMax to 0.9. For
                             ' example, Min 10 and Max 50 give P1 = 0.8/40 = 0.02 and P0 = 0.1 -
                             ' 0.8·10/40 = -0.1, so 10 becomes 0.1 and 50 becomes 0.9. Class
                             ' parameters keep the fixed 0.1 and 0.8.
-                            X_Min = 0.1 - 0.8 * Net1.NNMin(Maximum) / (Net1.NNMax(Maximum) - Net1.NNMin(Maximum))
-                            X_Max = 0.8 / (Net1.NNMax(Maximum) - Net1.NNMin(Maximum))
+                            X_Min = 0.1 - 0.8 * Net1.NNMin(ParamIndex) / (Net1.NNMax(ParamIndex) - Net1.NNMin(ParamIndex))
+                            X_Max = 0.8 / (Net1.NNMax(ParamIndex) - Net1.NNMin(ParamIndex))
                         End If
                     End If
-                    If Net1.TrafoType(Maximum) = "Log" Then
+                    If Net1.TrafoType(ParamIndex) = "Log" Then
                         ' This is the linear scaling applied to ln(x). Math.Log gives finite
                         ' values only for NNMin and NNMax above zero.
-                        LogMin = System.Math.Log(Net1.NNMin(Maximum))
-                        LogMax = System.Math.Log(Net1.NNMax(Maximum))
+                        LogMin = System.Math.Log(Net1.NNMin(ParamIndex))
+                        LogMax = System.Math.Log(Net1.NNMax(ParamIndex))
                         X_Min = 0.1 - 0.8 * LogMin / (LogMax - LogMin)
                         X_Max = 0.8 / (LogMax - LogMin)
                     End If
-                    If Net1.TrafoType(Maximum) = "Sig" Then
+                    If Net1.TrafoType(ParamIndex) = "Sig" Then
                         ' For example, mean 20 and standard deviation 4 give A = 0.4, P0 = 8 and
                         ' P1 = -0.4.
-                        A_faktor = 1.6 / Net1.NNStdabw(Maximum)
-                        X_Min = A_faktor * Net1.NNMittel(Maximum)
+                        A_faktor = 1.6 / Net1.NNStdabw(ParamIndex)
+                        X_Min = A_faktor * Net1.NNMittel(ParamIndex)
                         X_Max = -A_faktor
                     End If
                     .Cells(p, 4).Value = CStr(X_Min)
@@ -387,35 +387,35 @@ Partial Module ExcelCommunicationModule
                 For q = 1 To Net1.OutputNodeCount
                     p = q + n1
                     Index = Net1.OutputNodeOutput(q)
-                    Maximum = Net1.OutputParentIndex(Index)
+                    ParamIndex = Net1.OutputParentIndex(Index)
                     .Cells(p, 1).Value = "' " & CStr(q)
                     .Cells(p, 2).Value = Net1.OutputNodeNames(q)
-                    .Cells(p, 3).Value = Net1.TrafoType(Maximum)
+                    .Cells(p, 3).Value = Net1.TrafoType(ParamIndex)
                     X_Min = 0.0
                     X_Max = 0.0
-                    If Net1.TrafoType(Maximum) = "Lin" Then
+                    If Net1.TrafoType(ParamIndex) = "Lin" Then
                         X_Min = -0.125 'Min
                         X_Max = 1.25 'Max
-                        If Net1.NNClnum(Maximum) = 0 Then
+                        If Net1.NNClnum(ParamIndex) = 0 Then
                             ' This reverses the input scaling: y = 0.1 gives NNMin and y = 0.9
                             ' gives NNMax. For example, Min 10 and Max 50 give P0 = 10 - 40/8 = 5
                             ' and P1 = 40/0.8 = 50, so 5 + 50·0.9 = 50. The class values -0.125
                             ' and 1.25 are the same formula with Min 0 and Max 1.
-                            X_Min = Net1.NNMin(Maximum) - (Net1.NNMax(Maximum) - Net1.NNMin(Maximum)) / 8
-                            X_Max = (Net1.NNMax(Maximum) - Net1.NNMin(Maximum)) / 0.8
+                            X_Min = Net1.NNMin(ParamIndex) - (Net1.NNMax(ParamIndex) - Net1.NNMin(ParamIndex)) / 8
+                            X_Max = (Net1.NNMax(ParamIndex) - Net1.NNMin(ParamIndex)) / 0.8
                         End If
                     End If
-                    If Net1.TrafoType(Maximum) = "Log" Then
-                        LogMin = System.Math.Log(Net1.NNMin(Maximum))
-                        LogMax = System.Math.Log(Net1.NNMax(Maximum))
+                    If Net1.TrafoType(ParamIndex) = "Log" Then
+                        LogMin = System.Math.Log(Net1.NNMin(ParamIndex))
+                        LogMax = System.Math.Log(Net1.NNMax(ParamIndex))
                         X_Min = LogMin - (LogMax - LogMin) / 8
                         X_Max = (LogMax - LogMin) / 0.8
                     End If
-                    If Net1.TrafoType(Maximum) = "Sig" Then
+                    If Net1.TrafoType(ParamIndex) = "Sig" Then
                         ' Mean 20 and standard deviation 4 give P0 = 20 and P1 = -1/0.4 = -2.5,
                         ' the reciprocal of the input-side factor.
-                        A_faktor = 1.6 / Net1.NNStdabw(Maximum)
-                        X_Min = Net1.NNMittel(Maximum)
+                        A_faktor = 1.6 / Net1.NNStdabw(ParamIndex)
+                        X_Min = Net1.NNMittel(ParamIndex)
                         X_Max = -1 / A_faktor
                     End If
                     .Cells(p, 4).Value = CStr(X_Min)
@@ -426,13 +426,13 @@ Partial Module ExcelCommunicationModule
                 n1 = p + 3
                 .cells(n1, 1).value = All_Labels(2310, language)
                 n1 = n1 + 1
-                NNClassCount = Net1.HiddenNodesCount
+                HiddenCount = Net1.HiddenNodesCount
                 ' Weights start in column 2, so 255 hidden nodes fill columns 2 to 256, the last
                 ' column of an .xls sheet. The same cap limits the rows of the hidden-to-output
                 ' table.
-                If NNClassCount > 255 Then NNClassCount = 255
+                If HiddenCount > 255 Then HiddenCount = 255
                 .Cells(n1, 1).Value = "Inputnode/Hiddennode"
-                For q = 1 To NNClassCount
+                For q = 1 To HiddenCount
                     .Cells(n1, q + 1).Value = CStr(q)
                 Next q
                 ' There is one row more than there are input nodes. The last row holds the bias
@@ -446,7 +446,7 @@ Partial Module ExcelCommunicationModule
                         .Cells(p, 1).Value = "Bias = 1"
                     End If
 
-                    For q = 1 To NNClassCount
+                    For q = 1 To HiddenCount
                         .Cells(p, q + 1).Value = CStr(Net1.InputToHiddenWeight(k, q))
                     Next q
                 Next k
@@ -459,7 +459,7 @@ Partial Module ExcelCommunicationModule
                     .Cells(n1, i + 1).Value = CStr(i)
                 Next i
 
-                For q = 1 To NNClassCount
+                For q = 1 To HiddenCount
                     p = q + n1
                     Text = "' " & CStr(q)
                     .Cells(p, 1).Value = Text
@@ -701,12 +701,12 @@ Partial Module ExcelCommunicationModule
             Try
                 ' Excel 12.0 (2007) and later save .xlsx by default, so the name ends in .xlsx
                 ' from version 12 on; older versions keep .xls.
-                CSVDateiname = Net1.path & "\" & Net1.applicationname & "_protokoll.xls"
+                DokuDateiname = Net1.path & "\" & Net1.applicationname & "_protokoll.xls"
                 If Val(oXL.version) >= 12 Then
-                    CSVDateiname = Net1.path & "\" & Net1.applicationname & "_protokoll.xlsx"
+                    DokuDateiname = Net1.path & "\" & Net1.applicationname & "_protokoll.xlsx"
                 End If
                 ' A save error leaves the workbook open unsaved and its message in ErrMess.
-                oWB.application.activeworkbook.saveas(CSVDateiname)
+                oWB.application.activeworkbook.saveas(DokuDateiname)
             Catch ex As Exception
                 ErrMess = ex.Message
             End Try
