@@ -736,12 +736,9 @@ Friend Class ScatterPlotForm
     '*                                                                        *
     '**************************************************************************
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim ClipBitmap As Bitmap
-        ClipBitmap = GenerateBitmap()
-
         ' With this overload the image remains on the clipboard only while the application is
         ' running.
-        Clipboard.SetDataObject(ClipBitmap)
+        Clipboard.SetDataObject(GenerateBitmap())
 
     End Sub
 

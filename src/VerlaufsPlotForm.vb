@@ -501,8 +501,7 @@ L0:
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim bml As Bitmap
-        bml = GenerateBitmap()
+        GenerateBitmap()
         ' GenerateBitmap stores its new bitmap in Bm, so Bm is the image just drawn.
         Clipboard.SetDataObject((Bm))
     End Sub
