@@ -120,7 +120,7 @@ Friend Class VerlaufsPlotForm
     ''' <summary>
     ''' Placeholder image; Copy replaces it with a 600x300 rendering.
     ''' </summary>
-    Private Sub ScatterPlotForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub VerlaufsPlotForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Bm = New Bitmap(PictureBox1.ClientSize.Width, PictureBox1.ClientSize.Height)
 
@@ -401,7 +401,7 @@ L0:
 
     End Sub
 
-    Private Sub ScatterPlotForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub VerlaufsPlotForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         PictureBox1.Refresh()
     End Sub
 
