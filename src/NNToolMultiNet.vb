@@ -2868,7 +2868,7 @@ Iterationsende:
 
                 ' On a validation error the counter takes MNErrorcode instead, for example -10003
                 ' for column 3.
-                NNCSerrcounter = NNCSerrcode * 1 ' ERRCODE 4000-4099 Registerialisierungsfehler
+                NNCSerrcounter = NNCSerrcode ' ERRCODE 4000-4099 Registerialisierungsfehler
             End If
             Exit Property
 NNCSREgSeterror:

@@ -26,7 +26,7 @@ Partial Public Class NNToolNet
         PrintLine(10, filename)
         filename = path & "\" & applicationname & ".dsc"
         PrintLine(10, filename)
-        If Val(shift) = 0 Then
+        If shift = 0 Then
             filename = path & "\" & applicationname & ".ptp"
         Else
             filename = path & "\" & applicationname & ".spt"

@@ -503,7 +503,7 @@ L0:
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         GenerateBitmap()
         ' GenerateBitmap stores its new bitmap in Bm, so Bm is the image just drawn.
-        Clipboard.SetDataObject((Bm))
+        Clipboard.SetDataObject(Bm)
     End Sub
 
     ''' <summary>
