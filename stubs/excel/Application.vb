@@ -86,8 +86,7 @@ Public Class Workbooks
 
     ''' <summary>Opens a new workbook with one sheet, makes it the active one and returns it.</summary>
     Public Function Add() As Workbook
-        Dim wb As New Workbook(_app)
-        Return wb
+        Return New Workbook(_app)
     End Function
 
     Friend Sub Register(wb As Workbook)
