@@ -97,8 +97,7 @@ Module Program
     ''' </summary>
     Sub Statistik(ByVal net As NNToolNet)
         Dim i As Integer
-        Dim ok As Boolean = net.CalcLernTestSetF()
-        Console.WriteLine("CalcLernTestSetF: " & ok)
+        Console.WriteLine("CalcLernTestSetF: " & net.CalcLernTestSetF())
         For i = 1 To net.OutputNodeCount
             Console.WriteLine(String.Format("  node {0}: hidden {1}, iterations {2}, correlation {3}, rel. error {4}", net.OutputNodeNames(i),
                 net.OutputNodeInnerNodes(i), net.OutputNodeIterations(i), net.OutputNodeCorrelation(i), net.OutputNodeRelError(i)))
