@@ -1,5 +1,5 @@
 ''' <summary>
-''' J1 to J3: creating a net, opening and analysing a data file, configuring the net.
+''' Creating a net, opening and analysing a data file, configuring the net.
 ''' </summary>
 Public Class DataTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J11 and the Excel export: the documentation workbook that Autodocu saves through the Excel
+''' Auto documentation and the Excel export: the documentation workbook that Autodocu saves through the Excel
 ''' stand-in.
 ''' </summary>
 Public Class DocuTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J8 and J9: influences through influ.exe and the influence window.
+''' Influences through influ.exe and the influence window.
 ''' </summary>
 Public Class InfluenceTests
 

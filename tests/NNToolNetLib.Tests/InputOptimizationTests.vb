@@ -1,5 +1,5 @@
 ''' <summary>
-''' J12: the input optimisation window. rauschen.pat has the inputs x1, rauschen (pseudo-random
+''' The input optimisation window. rauschen.pat has the inputs x1, rauschen (pseudo-random
 ''' noise), x2 and y = 1 + 2 x1 - 1.5 x2 + x1 x2.
 ''' </summary>
 Public Class InputOptimizationTests

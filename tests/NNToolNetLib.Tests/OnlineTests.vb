@@ -1,5 +1,5 @@
 ''' <summary>
-''' J13 to J16: the online application through NNControlServer: loading, evaluating a record,
+''' The online application through NNControlServer: loading, evaluating a record,
 ''' the controller step, the window and its simulation.
 ''' </summary>
 Public Class OnlineTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J10: the training results window shows the net's figures and opens the plots of the chosen
+''' The training results window shows the net's figures and opens the plots of the chosen
 ''' output.
 ''' </summary>
 Public Class TrainingResultsTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' J4 to J7: training through nnrun, loading a saved net, evaluating it, learn/test statistics.
+''' Training through nnrun, loading a saved net, evaluating it, learn/test statistics.
 ''' </summary>
 Public Class TrainingTests
 
