@@ -806,12 +806,12 @@ falscheingabe:
                         s = s + 1
                         If s = i Then
                             InputNodeInput = j
-                            GoTo nacknew
+                            GoTo ExitPoint
                         End If
                     Next
                 End If
             Next j
-nacknew:
+ExitPoint:
         End Get
     End Property
 
