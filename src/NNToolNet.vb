@@ -390,7 +390,7 @@ Partial Public Class NNToolNet
     End Function
 
     Private Sub OpenPatFile()
-        Dim laenge, PatFileLen, maxlaenge, n0, stop_flag As Int32
+        Dim laenge, maxfelder, maxlaenge, n0, semipos As Int32
         Dim filenamep As String
         Dim i As Int32
         PatFileOpen = False
@@ -402,7 +402,7 @@ Partial Public Class NNToolNet
         filenamep = path + "\" + applicationname + ".pat"
         FileOpen(10, filenamep, OpenMode.Input)
         datages = 0
-        PatFileLen = 0
+        maxfelder = 0
         maxlaenge = 0
 
         While Not EOF(10) ' Loop until end of file.
@@ -418,18 +418,18 @@ Partial Public Class NNToolNet
             If laenge > maxlaenge Then
                 maxlaenge = laenge
             End If
-            stop_flag = 1
+            semipos = 1
             n0 = 0
             ' Searching starts at position 2 and the loop also counts the final failed search, so
             ' n0 = semicolons + 1. Example: "a;b;c" gives 3. paramsges is the widest row.
-            While stop_flag > 0
-                stop_flag = InStr(stop_flag + 1, linestring, ";")
+            While semipos > 0
+                semipos = InStr(semipos + 1, linestring, ";")
                 n0 = n0 + 1
             End While
-            If n0 > PatFileLen Then PatFileLen = n0
+            If n0 > maxfelder Then maxfelder = n0
         End While
-        PatFileLen = PatFileLen - 1
-        paramsges = PatFileLen + 1
+        maxfelder = maxfelder - 1
+        paramsges = maxfelder + 1
         spaltenzahl = paramsges
         FileClose(10)
         ' Arrays are sized n+1 and used 1-based, so index 0 stays unused.
